@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+﻿Imports System.Data.OleDb
 
 ''' <summary>
 ''' Module-level records hold the current and default rows shared by the forms. ConexionConBD is one
@@ -44,6 +44,7 @@ Module modSyroRex
     Public gProgramaDemo As Boolean
 
     Sub Main()
+        Application.Run(MDIFra)
     End Sub
 
     ''' <summary>
@@ -52,7 +53,7 @@ Module modSyroRex
     ''' rounding 12.129 gives 12.12. The result is a Double, so it is the nearest binary value, not
     ''' an exact decimal.
     ''' </summary>
-    Public Function FormatNum(ByVal dblNumero As Double, ByVal intDec As Integer, ByVal Redondear As Boolean) As Double
+    Public Function FormatNum(ByVal dblNumero As Double, ByVal intDec As Integer, Optional ByVal Redondear As Boolean = True) As Double
         Dim Coma5, Deci, Numero As Double
         If Redondear Then
             If dblNumero < 0 Then Coma5 = -0.5 Else Coma5 = 0.5
@@ -160,7 +161,7 @@ Module modSyroRex
     ''' back to DatError, and if that is not a date either, DatError is returned as text. valor is
     ''' never changed.
     ''' </summary>
-    Public Function ValCDate(ByRef valor As String, ByVal tipo As String, ByVal DatError) As String
+    Public Function ValCDate(ByRef valor As String, ByVal tipo As String, ByVal DatError As Object) As String
         Dim dblDato As Integer
         Dim fechadato As Date
         Dim retDato As String = CType(DatError, String)
@@ -198,7 +199,7 @@ Module modSyroRex
     ''' Nothing, empty or blank text returns DatError. A varLong above 0 cuts to that many
     ''' characters and 0 keeps everything. Example: "Facturas" with 4 gives "Fact".
     ''' </summary>
-    Public Function ValString(ByVal varDato As Object, ByVal varLong As Integer, ByVal DatError As Object) As String
+    Public Function ValString(ByVal varDato As Object, Optional ByVal varLong As Integer = 0, Optional ByVal DatError As Object = "") As String
         Dim strDato As String
         Dim retDato As String = CType(DatError, String)
         Try
