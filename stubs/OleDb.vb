@@ -503,6 +503,27 @@ Namespace Global.System.Data.OleDb
             End Set
         End Property
 
+        ''' <summary>
+        ''' A join keeps all its rows, as in Jet: its table gets no key, since SQLite reports each
+        ''' joined table's own key as unique in the result.
+        ''' </summary>
+        Protected Overrides Function Fill(ByVal dataSet As DataSet, ByVal startRecord As Integer, ByVal maxRecords As Integer, ByVal srcTable As String, ByVal command As IDbCommand, ByVal behavior As CommandBehavior) As Integer
+            If command.CommandText.IndexOf(" JOIN", StringComparison.OrdinalIgnoreCase) < 0 Then Return MyBase.Fill(dataSet, startRecord, maxRecords, srcTable, command, behavior)
+            Dim accion As MissingSchemaAction = MissingSchemaAction
+            MissingSchemaAction = MissingSchemaAction.Add
+            Try
+                Return MyBase.Fill(dataSet, startRecord, maxRecords, srcTable, command, behavior And Not CommandBehavior.KeyInfo)
+            Finally
+                MissingSchemaAction = accion
+            End Try
+        End Function
+
+        Protected Overrides Function FillSchema(ByVal dataSet As DataSet, ByVal schemaType As SchemaType, ByVal command As IDbCommand, ByVal srcTable As String, ByVal behavior As CommandBehavior) As DataTable()
+            If command.CommandText.IndexOf(" JOIN", StringComparison.OrdinalIgnoreCase) < 0 Then Return MyBase.FillSchema(dataSet, schemaType, command, srcTable, behavior)
+            Fill(dataSet, 0, 0, srcTable, command, CommandBehavior.SchemaOnly)
+            Return New DataTable() {dataSet.Tables(srcTable)}
+        End Function
+
         Protected Overrides Sub OnRowUpdating(ByVal value As RowUpdatingEventArgs)
             RaiseEvent RowUpdating(Me, value)
         End Sub
