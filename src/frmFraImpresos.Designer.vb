@@ -122,6 +122,7 @@ Partial Class frmFraImpresos
         'ppcImpreso
         '
         Me.ppcImpreso.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ppcImpreso.Document = Me.pdImpreso
         Me.ppcImpreso.Location = New System.Drawing.Point(0, 29)
         Me.ppcImpreso.Name = "ppcImpreso"
         Me.ppcImpreso.Size = New System.Drawing.Size(784, 532)

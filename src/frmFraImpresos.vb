@@ -8,8 +8,8 @@ Imports System.Drawing.Printing
 Public Class frmFraImpresos
 
     ''' <summary>
-    ''' Clase de impreso: cada una tiene su rutina de dibujo. Albaran y Factura sin datos son los
-    ''' impresos en blanco del mismo nombre, y Formulario el resguardo y la orden de reparación.
+    ''' Kind of document, each with its drawing routine. Albaran and Factura with no data are the
+    ''' blank forms of the same shape; Formulario is the deposit slip and the repair order.
     ''' </summary>
     Private Enum Impreso
         Ninguno
@@ -22,8 +22,8 @@ Public Class frmFraImpresos
     End Enum
 
     ''' <summary>
-    ''' Columna de una tabla impresa: el campo de la consulta, su título, su ancho relativo y si se
-    ''' alinea a la derecha.
+    ''' A column of a printed table: the query's field, its title, its relative width and whether
+    ''' it is right-aligned.
     ''' </summary>
     Private Structure Columna
         Public Campo, Titulo As String
@@ -39,7 +39,7 @@ Public Class frmFraImpresos
     Private Shared ReadOnly fTablaN As New Font("Arial", 8, FontStyle.Bold)
     Private Shared ReadOnly fPeque As New Font("Arial", 7)
 
-    ' Alto reservado al pie de cada página, en centésimas de pulgada como todo lo que se dibuja.
+    ' Height kept for the foot of every page, in hundredths of an inch like all the drawing.
     Private Const ALTO_PIE As Single = 20
 
     Private mPrintDoc As String
@@ -47,7 +47,6 @@ Public Class frmFraImpresos
     Private mNumero As Long
 
     Private mCargado As Boolean
-    Private mPrimera As Integer
     Private mTotalPaginas As Integer
 
     Private mTipo As Impreso
@@ -57,18 +56,18 @@ Public Class frmFraImpresos
     Private mLineasTabla, mVtosTabla As DataTable
 
     ''' <summary>
-    ''' Filas que se imprimen: las del listado, los recibos, o las cabeceras de los albaranes o
-    ''' facturas (con su cliente y forma de pago). Nothing en los impresos en blanco.
+    ''' The rows printed: the list's, the receipts, or the headers of the notes or invoices (with
+    ''' their client and payment form). Nothing on blank forms.
     ''' </summary>
     Friend mDatos As DataTable
-    ''' <summary>Líneas impresas del albarán o factura en curso.</summary>
+    ''' <summary>The printed lines of the current note or invoice.</summary>
     Friend mLineas() As DataRow
-    ''' <summary>Desglose por tipo de IVA del albarán o factura en curso.</summary>
+    ''' <summary>The VAT breakdown by rate of the current note or invoice.</summary>
     Friend mIvas As List(Of datIva)
-    ''' <summary>Total del listado, o total del albarán o factura en curso.</summary>
+    ''' <summary>The list's total, or the total of the current note or invoice.</summary>
     Friend mTotal As Double
 
-    ' Estado del dibujo: documento y fila en curso, y páginas del documento y de la impresión.
+    ' Drawing state: current document and row, and pages of the document and of the whole run.
     Private mDoc, mFila, mPagina, mPaginas As Integer
     Private mVtos() As DataRow
     Private mValorado As Boolean
@@ -102,11 +101,19 @@ Public Class frmFraImpresos
         End Set
     End Property
 
+    ''' <summary>
+    ''' With the main window up, the window is an MDI child from the start: under Mono, setting
+    ''' MdiParent in Load while another child is open maximized recreates the window and hangs
+    ''' waiting for it. (A child of a main window not shown is never shown, so then Load sets it.)
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        If MDIFra.Visible Then Me.MdiParent = MDIFra
+    End Sub
+
     Private Sub frmFraImpresos_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.MdiParent = MDIFra
+        If Me.MdiParent Is Nothing Then Me.MdiParent = MDIFra
         Me.WindowState = FormWindowState.Maximized
-        ' The first page is 0 in .NET and 1 in Mono; the control starts on it.
-        mPrimera = ppcImpreso.StartPage
         pdImpreso.DefaultPageSettings.Margins = New Margins(50, 50, 50, 50)
         mCargado = True
         Preparar()
@@ -183,11 +190,11 @@ Public Class frmFraImpresos
                 mSql = mQryDs
                 mClave = "Rec_Id"
                 mColTotal = "Importe"
-                mColumnas = {Col("Numero", "Número", 10), Col("Plazo", "Plazo", 6), Col("CliNombre", "Cliente", 24), Col("NIF", "NIF", 11),
-                             Col("Vto", "Vto.", 10), Col("Importe", "Importe", 11, True), Col("Banco", "Banco", 16)}
+                mColumnas = {Col("Numero", "Número", 9), Col("Plazo", "Plazo", 6), Col("CliNombre", "Cliente", 30), Col("NIF", "NIF", 11),
+                             Col("Vto", "Vto.", 11), Col("Importe", "Importe", 11, True), Col("Banco", "Banco", 13)}
                 If mPrintDoc = "RemesaCta" Then
-                    mColumnas = {mColumnas(0), mColumnas(1), mColumnas(2), mColumnas(3), mColumnas(4), mColumnas(5),
-                                 Col("Banco", "Banco", 12), Col("BIC", "BIC", 12), Col("IBAN", "IBAN", 24)}
+                    mColumnas = {mColumnas(0), mColumnas(1), Col("CliNombre", "Cliente", 19), mColumnas(3), mColumnas(4), mColumnas(5), mColumnas(6),
+                                 Col("Cuenta", "BIC / IBAN", 24)}
                 End If
             Case "Recibos"
                 mTipo = Impreso.Recibos
@@ -241,13 +248,9 @@ Public Class frmFraImpresos
                 mTotal += ValCDbl(fila(mColTotal))
             Next
         End If
-        ' Mono's control throws on StartPage while its preview is not made, and it is made only
-        ' after the user has moved; so the page is reset only when it was moved.
-        If ppcImpreso.StartPage <> mPrimera Then ppcImpreso.StartPage = mPrimera
-        ppcImpreso.Document = pdImpreso
+        ppcImpreso.StartPage = 0
         ppcImpreso.InvalidatePreview()
         ppcImpreso.Visible = True
-        ppcImpreso.Invalidate()
     End Sub
 
     Private Function Col(ByVal campo As String, ByVal titulo As String, ByVal ancho As Single, Optional ByVal derecha As Boolean = False) As Columna
@@ -350,11 +353,11 @@ Public Class frmFraImpresos
     End Sub
 
     Private Sub mnuPagAnterior_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPagAnterior.Click
-        IrPagina(ppcImpreso.StartPage - mPrimera - 1)
+        IrPagina(ppcImpreso.StartPage - 1)
     End Sub
 
     Private Sub mnuPagSiguiente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPagSiguiente.Click
-        IrPagina(ppcImpreso.StartPage - mPrimera + 1)
+        IrPagina(ppcImpreso.StartPage + 1)
     End Sub
 
     Private Sub mnuPagUltimo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPagUltimo.Click
@@ -370,12 +373,12 @@ Public Class frmFraImpresos
     ''' </summary>
     Private Sub IrPagina(ByVal pagina As Integer)
         If mTotalPaginas = 0 OrElse Not ppcImpreso.Visible Then Exit Sub
-        ppcImpreso.StartPage = mPrimera + Math.Max(0, Math.Min(pagina, mTotalPaginas - 1))
+        ppcImpreso.StartPage = Math.Max(0, Math.Min(pagina, mTotalPaginas - 1))
         MostrarPagina()
     End Sub
 
     Private Sub MostrarPagina()
-        lblPagina.Text = "Página " & If(mTotalPaginas = 0, 0, ppcImpreso.StartPage - mPrimera + 1) & " de " & mTotalPaginas
+        lblPagina.Text = "Página " & If(mTotalPaginas = 0, 0, ppcImpreso.StartPage + 1) & " de " & mTotalPaginas
     End Sub
 
     Private Sub pdImpreso_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles pdImpreso.BeginPrint
@@ -419,7 +422,8 @@ Public Class frmFraImpresos
     Private Function Texto(ByVal g As Graphics, ByVal s As String, ByVal f As Font, ByVal x As Single, ByVal y As Single,
                            ByVal ancho As Single, Optional ByVal alineacion As StringAlignment = StringAlignment.Near) As Single
         If String.IsNullOrEmpty(s) Then Return f.GetHeight(g)
-        Using formato As New StringFormat
+        ' Without NoClip, Mono cuts the accents of capitals (Á, Ñ) that rise above the box.
+        Using formato As New StringFormat(StringFormatFlags.NoClip)
             formato.Alignment = alineacion
             Dim alto As Single = Math.Max(g.MeasureString(s, f, New SizeF(ancho, 10000), formato).Height, f.GetHeight(g))
             g.DrawString(s, f, Brushes.Black, New RectangleF(x, y, ancho, alto), formato)
@@ -484,7 +488,7 @@ Public Class frmFraImpresos
     Private Function AltoFila(ByVal g As Graphics, ByVal anchos() As Single, ByVal valores() As String, ByVal f As Font) As Single
         Dim alto As Single = f.GetHeight(g)
         For i As Integer = 0 To valores.Length - 1
-            If valores(i) <> "" Then alto = Math.Max(alto, g.MeasureString(valores(i), f, CInt(anchos(i) - 6)).Height)
+            If valores(i) <> "" Then alto = Math.Max(alto, g.MeasureString(valores(i), f, CInt(anchos(i) - 10)).Height)
         Next
         Return alto + 5
     End Function
@@ -502,7 +506,7 @@ Public Class frmFraImpresos
         If titulo Then g.FillRectangle(Brushes.Gainsboro, x, y, total, alto)
         Dim xc As Single = x
         For i As Integer = 0 To valores.Length - 1
-            Texto(g, valores(i), f, xc + 3, y + 2, anchos(i) - 6, If(columnas(i).Derecha, StringAlignment.Far, StringAlignment.Near))
+            Texto(g, valores(i), f, xc + 5, y + 2, anchos(i) - 10, If(columnas(i).Derecha, StringAlignment.Far, StringAlignment.Near))
             xc += anchos(i)
         Next
         g.DrawLine(If(titulo, Pens.Black, Pens.Silver), x, y + alto, x + total, y + alto)
@@ -515,12 +519,14 @@ Public Class frmFraImpresos
 
     ''' <summary>
     ''' A field of a row as printed: dates as dd/MM/yyyy, amounts and percentages with two
-    ''' decimals, "Plazo" as NPlazo/TPlazo and "DM" in words.
+    ''' decimals, "Plazo" as NPlazo/TPlazo, "DM" in words and "Cuenta" as BIC over IBAN.
     ''' </summary>
     Private Function Valor(ByVal fila As DataRow, ByVal campo As String) As String
         Select Case campo
             Case "Plazo"
                 Return fila("NPlazo") & "/" & fila("TPlazo")
+            Case "Cuenta"
+                Return ValString(fila("BIC")) & vbCrLf & ValString(fila("IBAN"))
             Case "DM"
                 Select Case UCase(ValString(fila("DM")))
                     Case "D" : Return "Días"
@@ -714,11 +720,17 @@ Public Class frmFraImpresos
         g.Restore(estado)
 
         If cab Is Nothing Then
-            ' A blank form gets empty ruled lines down to its foot.
-            Dim vacias(columnas.Length - 1) As String
-            Do While y + AltoFila(g, anchos, vacias, fTabla) + 4 <= limite - altoPie
-                y += Fila(g, r.Left, y, columnas, anchos, vacias, fTabla)
+            ' A blank form gets ruled lines to write on, with the columns marked, down to its foot.
+            Dim y0 As Single = y
+            Do While y + 44 <= limite - altoPie
+                y += 22
+                g.DrawLine(Pens.Silver, r.Left, y, r.Right, y)
             Loop
+            Dim x As Single = r.Left
+            For i As Integer = 0 To anchos.Length - 2
+                x += anchos(i)
+                g.DrawLine(Pens.Silver, x, y0, x, y)
+            Next
         End If
         Do While mFila < mLineas.Length
             Dim l As DataRow = mLineas(mFila)
@@ -873,13 +885,17 @@ Public Class frmFraImpresos
         Dim escala As Single = Math.Min(r.Width / 682.0!, (r.Bottom - ALTO_PIE - y - 2 * hueco) / (3 * 279.0!))
         Dim x As Single = r.Left + (r.Width - 682 * escala) / 2
 
+        Dim impresos As Integer = 0
+
+        ' A dashed line between receipts marks where to cut.
         Using corte As New Pen(Color.Gray)
             corte.DashStyle = Drawing2D.DashStyle.Dash
             Do While mFila < mDatos.Rows.Count AndAlso y + 279 * escala <= r.Bottom - ALTO_PIE + 1
-                If y > r.Top + 200 Then g.DrawLine(corte, r.Left, y - hueco / 2, r.Right, y - hueco / 2)
+                If impresos > 0 Then g.DrawLine(corte, r.Left, y - hueco / 2, r.Right, y - hueco / 2)
                 Recibo(g, x, y, escala, mDatos.Rows(mFila))
                 y += 279 * escala + hueco
                 mFila += 1
+                impresos += 1
             Loop
         End Using
         e.HasMorePages = mFila < mDatos.Rows.Count
