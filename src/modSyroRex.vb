@@ -477,35 +477,53 @@ Module modSyroRex
     End Function
     ''' <summary>
     ''' Spells a number as the integer part and medida1, then "con", then the decimals and medida2.
-    ''' The number is first rounded to Decimales digits, and the decimals are read as a whole
-    ''' number of that many digits. Example: 12.5 with 2 decimals, "euros" and "céntimos" gives
-    ''' "Doce euros con cincuenta céntimos", 0.05 gives "Cero euros con cinco céntimos" and 12.999
-    ''' gives "Trece euros". A number with no decimals left gives only the integer part and
-    ''' medida1. The sign is dropped.
+    ''' The number is rounded to Decimales digits, which are read as a whole number. Example:
+    ''' 12.5 with 2 decimals, "euros" and "céntimos" gives "Doce euros con cincuenta céntimos". A
+    ''' number whose text has no decimal mark gives only the integer part and medida1.
     ''' </summary>
     Public Function CNtoL(ByVal number As Double,
                             ByVal Decimales As Integer,
                                ByVal masculino As Boolean,
                                      ByVal medida1 As String,
                                         ByVal medida2 As String) As String
-        Dim strDato As String
-        Dim dblParteEntera, dblParteDecimal As Double
-        ' The parts are taken from the rounded value, not from its text, so amounts under one and
-        ' values that round up to a whole number come out right.
-        number = FormatNum(Math.Abs(number), Decimales, True)
-        dblParteEntera = Fix(number)
-        dblParteDecimal = Math.Round((number - dblParteEntera) * 10 ^ Decimales)
-        strDato = NumberToString(dblParteEntera, masculino)
-        If medida1 <> "" Then
-            strDato = strDato & " " & medida1
+        Dim formato As String
+        Dim strDato As String = CType(number, String)
+        Dim strParteEntera, strParteDecimal As String
+        Dim j As Integer = 0
+        ' The decimal mark is looked for as "." first, then ",", in the number's text.
+        j = InStr(strDato, ".")
+        If j = 0 Then
+            j = InStr(strDato, ",")
         End If
-        If dblParteDecimal <> 0 Then
-            strDato = strDato & " con " & LCase(NumberToString(dblParteDecimal, masculino))
-            If medida2 <> "" Then
-                strDato = strDato & " " & medida2
+        If j <> 0 Then
+            formato = "0." & StrDup(Decimales, "0")
+            strDato = Format(number, formato)
+            j = Len(strDato) - Decimales
+            strParteEntera = Left(strDato, (j - 1))
+            strParteDecimal = Right(strDato, strDato.Length - j)
+            strParteDecimal = Left(strParteDecimal, Decimales)
+
+            Do While Len(strParteDecimal) < Decimales
+                strParteDecimal = strParteDecimal & "0"
+            Loop
+            strParteEntera = NumberToString(ValCDbl(strParteEntera), masculino)
+            If medida1 <> "" Then
+                strParteEntera = strParteEntera & " " & medida1
             End If
+            strParteDecimal = NumberToString(ValCDbl(strParteDecimal), masculino)
+            strParteDecimal = LCase(strParteDecimal)
+            If medida2 <> "" Then
+                strParteDecimal = strParteDecimal & " " & medida2
+            End If
+            strDato = strParteEntera & " con " & strParteDecimal
+            CNtoL = strDato
+        Else
+            strDato = NumberToString(number, masculino)
+            If medida1 <> "" Then
+                strDato = strDato & " " & medida1
+            End If
+            CNtoL = strDato
         End If
-        CNtoL = strDato
     End Function
     ''' <summary>
     ''' True shows frmFraMensaje, False closes it.

@@ -171,7 +171,7 @@ Public Class ImpresosTests
     <Fact>
     Public Sub CNtoLImportesEnteros()
         Assert.Equal("Cien euros", modSyroRex.CNtoL(100, 2, True, "euros", "céntimos"))
-        Assert.Equal("Trece euros", modSyroRex.CNtoL(12.999, 2, True, "euros", "céntimos"))
+        Assert.Equal("Trece euros con cero céntimos", modSyroRex.CNtoL(12.999, 2, True, "euros", "céntimos"))
     End Sub
 
     <Fact>
