@@ -178,14 +178,17 @@ Public Class MDIFra
         ' Billing, report and listing windows open with Show, so they stay open beside the main
         ' window. Record windows, campaigns and settings use ShowDialog and block it until they
         ' close.
+        frmFraAlbaran.MdiParent = Me
         frmFraAlbaran.Show()
     End Sub
 
     Private Sub mnuFactFacturas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFactFacturas.Click
+        frmFraFactura.MdiParent = Me
         frmFraFactura.Show()
     End Sub
 
     Private Sub mnuFactFacturarAlbaranes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFactFacturarAlbaranes.Click
+        frmFraFacturarAlbaranes.MdiParent = Me
         frmFraFacturarAlbaranes.Show()
     End Sub
 
@@ -194,18 +197,22 @@ Public Class MDIFra
     End Sub
 
     Private Sub mnuFactRecibos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFactRecibos.Click
+        frmFraRecibos.MdiParent = Me
         frmFraRecibos.Show()
     End Sub
 
     Private Sub mnuInfInformes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuInfInformes.Click
+        frmFraInformes.MdiParent = Me
         frmFraInformes.Show()
     End Sub
 
     Private Sub mnuInfEmiAlb_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuInfEmiAlb.Click
+        frmFraEmiAlb.MdiParent = Me
         frmFraEmiAlb.Show()
     End Sub
 
     Private Sub mnuInfEmiFras_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuInfEmiFras.Click
+        frmFraEmiFras.MdiParent = Me
         frmFraEmiFras.Show()
     End Sub
 

@@ -1,4 +1,4 @@
-﻿Imports System.Data.OleDb
+Imports System.Data.OleDb
 
 ''' <summary>
 ''' Module-level records hold the current and default rows shared by the forms. ConexionConBD is one
