@@ -194,6 +194,7 @@ Public Class MDIFra
     End Sub
 
     Private Sub mnuFactRecibos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFactRecibos.Click
+        frmFraRecibos.MdiParent = Me
         frmFraRecibos.Show()
     End Sub
 

@@ -37,7 +37,9 @@ Public Class frmFraRecibos
     Private strQryImpr As String
 
     Private Sub frmFraRecibos_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Pending grid edits are saved before the form closes.
+        ' Pending grid edits, the current row's too, are saved before the form closes.
+        If dgvRecibos.IsCurrentCellInEditMode Then dgvRecibos.EndEdit()
+        If Not IsNothing(dgvRecibos.CurrentCell) Then dsBase.Tables("Recibos").Rows(dgvRecibos.CurrentCell.RowIndex).EndEdit()
         If mFichaChange Then
             daRecibos.Update(dsBase, "Recibos")
             mFichaChange = False
