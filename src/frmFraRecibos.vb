@@ -836,12 +836,12 @@ Public Class frmFraRecibos
     End Sub
 
     ''' <summary>
-    ''' Removing the grid row deletes the bound DataRow, and the DELETE is sent at once with no
+    ''' The current row's DataRow is deleted, and the DELETE is sent at once with no
     ''' confirmation. Update also writes any other pending edits, even when there is no current row.
     ''' </summary>
     Private Sub ReciboEliminar()
         If Not IsNothing(dgvRecibos.CurrentRow) Then
-            dgvRecibos.Rows.Remove(dgvRecibos.CurrentRow)
+            CType(dgvRecibos.CurrentRow.DataBoundItem, DataRowView).Delete()
         End If
 
         daRecibos.Update(dsBase, "Recibos")
