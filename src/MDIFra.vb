@@ -199,14 +199,17 @@ Public Class MDIFra
     End Sub
 
     Private Sub mnuInfInformes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuInfInformes.Click
+        frmFraInformes.MdiParent = Me
         frmFraInformes.Show()
     End Sub
 
     Private Sub mnuInfEmiAlb_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuInfEmiAlb.Click
+        frmFraEmiAlb.MdiParent = Me
         frmFraEmiAlb.Show()
     End Sub
 
     Private Sub mnuInfEmiFras_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuInfEmiFras.Click
+        frmFraEmiFras.MdiParent = Me
         frmFraEmiFras.Show()
     End Sub
 

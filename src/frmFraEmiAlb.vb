@@ -28,9 +28,11 @@ Partial Public Class frmFraEmiAlb
     Dim strQryImpr As String
 
     ''' <summary>
-    ''' Unsaved Sel and Impr changes are written before the form goes away.
+    ''' Unsaved Sel and Impr changes, the current row's too, are written before the form goes away.
     ''' </summary>
     Private Sub frmFraEmiAlb_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
+        If dgvFacturas.IsCurrentCellInEditMode Then dgvFacturas.EndEdit()
+        If Not IsNothing(dgvFacturas.CurrentCell) Then dsBase.Tables("Albaranes").Rows(dgvFacturas.CurrentCell.RowIndex).EndEdit()
         If mFichaChange = True Then
             daAlbaranes.Update(dsBase, "Albaranes")
             mFichaChange = False

@@ -36,7 +36,9 @@ Public Class frmFraEmiFras
     Dim strQryImpr As String
 
     Private Sub frmFraEmiFras_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        'Actualice la base de datos al salir
+        'Actualice la base de datos al salir, la fila actual también
+        If dgvFacturas.IsCurrentCellInEditMode Then dgvFacturas.EndEdit()
+        If Not IsNothing(dgvFacturas.CurrentCell) Then dsBase.Tables("Facturas").Rows(dgvFacturas.CurrentCell.RowIndex).EndEdit()
         If mFichaChange Then
             'Actualice la base de datosS
             daFacturas.Update(dsBase, "Facturas")
