@@ -299,8 +299,10 @@ Partial Public Class frmFraEmiAlb
         Dim Importe As Double
         Dim Filtro As Boolean = False
 
-        ' Pending edits are saved first, because the table is cleared further down and unsaved
-        ' flags would be lost.
+        ' Pending edits, the current row's too, are saved first, because the table is cleared
+        ' further down and unsaved flags would be lost.
+        If dgvFacturas.IsCurrentCellInEditMode Then dgvFacturas.EndEdit()
+        If Not IsNothing(dgvFacturas.CurrentCell) Then dsBase.Tables("Albaranes").Rows(dgvFacturas.CurrentCell.RowIndex).EndEdit()
         If mFichaChange Then
             daAlbaranes.Update(dsBase, "Albaranes")
             mFichaChange = False

@@ -326,7 +326,10 @@ Public Class frmFraEmiFras
         Dim mImporte As Double
         Dim blnWhere As Boolean = False
 
-        ' Unsaved marks are written before Rows.Clear below, which would discard them.
+        ' Unsaved marks, the current row's too, are written before Rows.Clear below, which would
+        ' discard them.
+        If dgvFacturas.IsCurrentCellInEditMode Then dgvFacturas.EndEdit()
+        If Not IsNothing(dgvFacturas.CurrentCell) Then dsBase.Tables("Facturas").Rows(dgvFacturas.CurrentCell.RowIndex).EndEdit()
         If mFichaChange Then
             'Actualice la base de datosS
             daFacturas.Update(dsBase, "Facturas")

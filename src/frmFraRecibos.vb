@@ -394,7 +394,10 @@ Public Class frmFraRecibos
         Dim strFrom As String
 
         mTrue = False       'Por defecto
-        ' Pending edits are saved first because the loaded rows are discarded further down.
+        ' Pending edits, the current row's too, are saved first because the loaded rows are
+        ' discarded further down.
+        If dgvRecibos.IsCurrentCellInEditMode Then dgvRecibos.EndEdit()
+        If Not IsNothing(dgvRecibos.CurrentCell) Then dsBase.Tables("Recibos").Rows(dgvRecibos.CurrentCell.RowIndex).EndEdit()
         If mFichaChange Then
             daRecibos.Update(dsBase, "Recibos")
             mFichaChange = False
