@@ -37,7 +37,9 @@ Public Class frmFraRecibos
     Private strQryImpr As String
 
     Private Sub frmFraRecibos_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Pending grid edits are saved before the form closes.
+        ' Pending grid edits, the current row's too, are saved before the form closes.
+        If dgvRecibos.IsCurrentCellInEditMode Then dgvRecibos.EndEdit()
+        If Not IsNothing(dgvRecibos.CurrentCell) Then dsBase.Tables("Recibos").Rows(dgvRecibos.CurrentCell.RowIndex).EndEdit()
         If mFichaChange Then
             daRecibos.Update(dsBase, "Recibos")
             mFichaChange = False
@@ -392,7 +394,10 @@ Public Class frmFraRecibos
         Dim strFrom As String
 
         mTrue = False       'Por defecto
-        ' Pending edits are saved first because the loaded rows are discarded further down.
+        ' Pending edits, the current row's too, are saved first because the loaded rows are
+        ' discarded further down.
+        If dgvRecibos.IsCurrentCellInEditMode Then dgvRecibos.EndEdit()
+        If Not IsNothing(dgvRecibos.CurrentCell) Then dsBase.Tables("Recibos").Rows(dgvRecibos.CurrentCell.RowIndex).EndEdit()
         If mFichaChange Then
             daRecibos.Update(dsBase, "Recibos")
             mFichaChange = False
@@ -834,12 +839,12 @@ Public Class frmFraRecibos
     End Sub
 
     ''' <summary>
-    ''' Removing the grid row deletes the bound DataRow, and the DELETE is sent at once with no
+    ''' The current row's DataRow is deleted, and the DELETE is sent at once with no
     ''' confirmation. Update also writes any other pending edits, even when there is no current row.
     ''' </summary>
     Private Sub ReciboEliminar()
         If Not IsNothing(dgvRecibos.CurrentRow) Then
-            dgvRecibos.Rows.Remove(dgvRecibos.CurrentRow)
+            CType(dgvRecibos.CurrentRow.DataBoundItem, DataRowView).Delete()
         End If
 
         daRecibos.Update(dsBase, "Recibos")
