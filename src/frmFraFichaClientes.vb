@@ -367,6 +367,10 @@ Public Class frmFraFichaClientes
                                 ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvList.KeyDown
 
         If e.KeyCode = Keys.Enter Then
+            ' The grid moves its current row down after this key; it is put back on the row the card
+            ' shows, so Guardar and Eliminar act on that row.
+            Dim fila As Integer = dgvList.CurrentCellAddress.Y
+            If fila >= 0 And Me.Tag <> "Salir" Then BeginInvoke(New MethodInvoker(Sub() dgvList.CurrentCell = dgvList(1, fila)))
             TabControl1.SelectedIndex = 1
             SelectItem = True
             If Me.Tag = "Salir" Then
@@ -568,6 +572,7 @@ Public Class frmFraFichaClientes
         Dim dv As DataView
         Dim nRow As DataRowView
         Dim VarReg As DataRowView
+        Dim fila As Integer
 
         ' Si no hay cambios salimos
         If Not mFichaChange Then
@@ -681,6 +686,7 @@ Public Class frmFraFichaClientes
                 dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
 
             Else
+                fila = dgvList.CurrentCell.RowIndex
                 VarReg = dsBase.Tables("Clientes").DefaultView(dgvList.CurrentCell.RowIndex)
                 VarReg.BeginEdit()
                 VarReg("Codigo") = regCli.Codigo
@@ -709,7 +715,11 @@ Public Class frmFraFichaClientes
 
             ' Salvamos los datos en la DB y releemos la informacion
             daFicha.Update(dsBase, "Clientes")
+            ' Emptied before the refill: the saved row kept the key the table gave it, so Fill
+            ' added the database's row beside it, and the grid kept blank rows.
+            dsBase.Tables("Clientes").Clear()
             daFicha.Fill(dsBase, "Clientes")
+            dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
 
             ' Grabamos datos para dejar indicador de no cambios en ficha
             mFichaChange = False

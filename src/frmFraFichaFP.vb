@@ -292,6 +292,10 @@ Public Class frmFraFichaFP
     '-------------------------------------------------------------------------------------------------------------------
     Private Sub dgvList_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvList.KeyDown
         If e.KeyCode = Keys.Enter Then
+            ' The grid moves its current row down after this key; it is put back on the row the card
+            ' shows, so Guardar and Eliminar act on that row.
+            Dim fila As Integer = dgvList.CurrentCellAddress.Y
+            If fila >= 0 And Me.Tag <> "Salir" Then BeginInvoke(New MethodInvoker(Sub() dgvList.CurrentCell = dgvList(1, fila)))
             TabControl1.SelectedIndex = 1
             SelectItem = True
             If Me.Tag = "Salir" Then Me.Close()
@@ -392,6 +396,7 @@ Public Class frmFraFichaFP
     '-------------------------------------------------------------------------------------------------------------------
     Private Sub GuardarDatos()
         Dim xFila As DataRowView       'Fila del DataView
+        Dim fila As Integer
 
         'Al Insertar un cambio en la Grid va a entrar y va a machacar el resgitro a pesar que lo estemos insertando 
         'asi que si esta insertando no machaque el registro y salga
@@ -447,6 +452,7 @@ Public Class frmFraFichaFP
                 dgvList.CurrentCell = dgvList.Item(1, dgvList.RowCount - 1)
             Else
                 'Actualizar el registro en Edicion 
+                fila = dgvList.CurrentCell.RowIndex
                 xFila = dsBase.Tables("FP").DefaultView.Item(dgvList.CurrentCell.RowIndex)
                 ' BeginEdit and EndEdit commit the five fields as one change.
                 xFila.BeginEdit()
@@ -463,8 +469,12 @@ Public Class frmFraFichaFP
 
             'Actualiza la fuente original de datos
             daFicha.Update(dsBase, "FP")
+            ' Emptied before the refill: the saved row kept the key the table gave it, so Fill
+            ' added the database's row beside it, and the grid kept blank rows.
+            dsBase.Tables("FP").Clear()
             ' Refresca y visualiza los datos
             daFicha.Fill(dsBase, "FP")
+            dgvList.CurrentCell = dgvList.Item(1, If(mFichaNew, dgvList.RowCount - 1, fila))
             mFichaChange = False
             mFichaNew = False
         Catch ex As Exception

@@ -218,6 +218,10 @@ Public Class frmFraFichaFam
 
     Private Sub dgvList_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvList.KeyDown
         If e.KeyCode = Keys.Enter Then
+            ' The grid moves its current row down after this key; it is put back on the row the card
+            ' shows, so Guardar and Eliminar act on that row.
+            Dim fila As Integer = dgvList.CurrentCellAddress.Y
+            If fila >= 0 And Me.Tag <> "Salir" Then BeginInvoke(New MethodInvoker(Sub() dgvList.CurrentCell = dgvList(1, fila)))
             TabControl1.SelectedIndex = 1
             SelectItem = True
             If Me.Tag = "Salir" Then
@@ -288,6 +292,7 @@ Public Class frmFraFichaFam
     End Sub
 
     Private Sub GuardarDatos()
+        Dim fila As Integer
 
         ' Without a pending change, saving does nothing.
         If Not mFichaChange Then
@@ -313,6 +318,7 @@ Public Class frmFraFichaFam
                 dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
             Else
                 Dim campos As DataRowView
+                fila = dgvList.CurrentCell.RowIndex
                 campos = dsBase.Tables("Familias").DefaultView(dgvList.CurrentCell.RowIndex)
                 regFam.Nombre = txtNombre.Text
                 campos.BeginEdit()
@@ -322,10 +328,13 @@ Public Class frmFraFichaFam
                 campos = Nothing
             End If
 
-            ' Update sends the pending insert, update or delete. Fill then re-reads the table,
-            ' merging by key.
+            ' Update sends the pending insert, update or delete. Fill then re-reads the table.
             daFicha.Update(dsBase, "Familias")
+            ' Emptied before the refill: the saved row kept the key the table gave it, so Fill
+            ' added the database's row beside it, and the grid kept blank rows.
+            dsBase.Tables("Familias").Clear()
             daFicha.Fill(dsBase, "Familias")
+            dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
 
             mFichaChange = False
             mFichaNew = False

@@ -212,6 +212,10 @@ Public Class frmFraFichaIVA
 
     Private Sub dgvList_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvList.KeyDown
         If e.KeyCode = Keys.Enter Then
+            ' The grid moves its current row down after this key; it is put back on the row the card
+            ' shows, so Guardar and Eliminar act on that row.
+            Dim fila As Integer = dgvList.CurrentCellAddress.Y
+            If fila >= 0 And Me.Tag <> "Salir" Then BeginInvoke(New MethodInvoker(Sub() dgvList.CurrentCell = dgvList(1, fila)))
             TabControl1.SelectedIndex = 1
             SelectItem = True
             If Me.Tag = "Salir" Then
@@ -281,6 +285,7 @@ Public Class frmFraFichaIVA
 
     Private Sub GuardarDatos()
         Dim drv As DataRowView
+        Dim fila As Integer
         ' mFichaChange is set only by keystrokes, so values filled in by code alone, as after
         ' Nuevo, are not saved.
         If mFichaChange = False Then
@@ -316,6 +321,7 @@ Public Class frmFraFichaIVA
                 drv = Nothing
                 dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
             Else
+                fila = dgvList.CurrentCell.RowIndex
                 drv = dsBase.Tables("Iva").DefaultView(dgvList.CurrentCell.RowIndex)
                 drv.BeginEdit()
                 drv.Item("Nombre") = regIva.Nombre
@@ -326,8 +332,12 @@ Public Class frmFraFichaIVA
             End If
 
             daFicha.Update(dsBase, "Iva")
+            ' Emptied before the refill: the saved row kept the key the table gave it, so Fill
+            ' added the database's row beside it, and the grid kept blank rows.
+            dsBase.Tables("Iva").Clear()
             ' This Fill re-reads the table from the database after the write.
             daFicha.Fill(dsBase, "Iva")
+            dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
             mFichaChange = False
             mFichaNew = False
 
@@ -396,7 +406,7 @@ Public Class frmFraFichaIVA
         mText.SelectAll()
     End Sub
 
-    Private Sub txtNombre_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtNombre.KeyDown, txtIva.KeyDown, txtIva.KeyDown
+    Private Sub txtNombre_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtNombre.KeyDown, txtIva.KeyDown, txtRec.KeyDown
         mFichaChange = True
     End Sub
 

@@ -256,6 +256,10 @@ Public Class frmFraFichaProductos
 
     Private Sub dgvList_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvList.KeyDown
         If e.KeyCode = Keys.Enter Then
+            ' The grid moves its current row down after this key; it is put back on the row the card
+            ' shows, so Guardar and Eliminar act on that row.
+            Dim fila As Integer = dgvList.CurrentCellAddress.Y
+            If fila >= 0 And Me.Tag <> "Salir" Then BeginInvoke(New MethodInvoker(Sub() dgvList.CurrentCell = dgvList(1, fila)))
             TabControl1.SelectedIndex = 1
             SelectItem = True
             If Me.Tag = "Salir" Then
@@ -338,8 +342,7 @@ Public Class frmFraFichaProductos
     End Sub
 
     Private Sub GuardarDatos()
-        ' Only typing sets mFichaChange. Picking a family or VAT through the list buttons alone
-        ' does not.
+        ' Typing or picking a family or VAT through the list buttons sets mFichaChange.
         If Not mFichaChange Then
             Exit Sub
         End If
@@ -615,6 +618,7 @@ Public Class frmFraFichaProductos
             regProd.Fam_Id = regFam.Fam_Id
             regProd.FNombre = regFam.Nombre
             txtFamilia.Text = regFam.Nombre
+            mFichaChange = True
         End If
     End Sub
 
@@ -626,6 +630,7 @@ Public Class frmFraFichaProductos
             regProd.Iva_Id = regIva.Iva_Id
             regProd.Iva = regIva.Iva
             txtIva.Text = regIva.Iva
+            mFichaChange = True
         End If
     End Sub
 
