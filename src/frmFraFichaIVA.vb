@@ -55,15 +55,15 @@ Public Class frmFraFichaIVA
         dgvList.Columns("Nombre").Visible = True
         dgvList.Columns("Nombre").Width = 250
 
-        dgvList.Columns("iva").Visible = True
-        dgvList.Columns("iva").HeaderText = "Iva"
-        dgvList.Columns("iva").DefaultCellStyle.Format = "##0.00"
-        dgvList.Columns("iva").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+        dgvList.Columns("Iva").Visible = True
+        dgvList.Columns("Iva").HeaderText = "Iva"
+        dgvList.Columns("Iva").DefaultCellStyle.Format = "##0.00"
+        dgvList.Columns("Iva").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
-        dgvList.Columns("rec").Visible = True
-        dgvList.Columns("rec").HeaderText = "Rec Equiv"
-        dgvList.Columns("rec").DefaultCellStyle.Format = "##0.00"
-        dgvList.Columns("rec").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+        dgvList.Columns("Rec").Visible = True
+        dgvList.Columns("Rec").HeaderText = "Rec Equiv"
+        dgvList.Columns("Rec").DefaultCellStyle.Format = "##0.00"
+        dgvList.Columns("Rec").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
         If dgvList.RowCount > 0 Then
             dgvList.FirstDisplayedScrollingRowIndex = 0

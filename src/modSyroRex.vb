@@ -789,6 +789,7 @@ Module modSyroRex
                     Dim filFam As DataRow
                     filFam = DS.Tables.Item("Familias").NewRow()
                     filFam.Item("Nombre") = "TEXT"
+                    filFam.Item("Nemo") = Microsoft.VisualBasic.Left(filFam.Item("Nombre"), 2)
                     DS.Tables("Familias").Rows.Add(filFam)
                     DA.Update(DS, "Familias")
                     DS.Tables("Familias").Rows.Clear()
