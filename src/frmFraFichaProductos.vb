@@ -426,13 +426,16 @@ Public Class frmFraFichaProductos
             End If
             daProd.Update(dsBase, "Productos")
 
-            ' CoProductos is rebuilt so the joined family and VAT names follow the change. The new
-            ' table has a new DefaultView, so any find filter is cleared and the grid has to be
-            ' rebound.
-            dsBase.Tables.Remove("CoProductos")
+            ' CoProductos is refilled so the joined family and VAT names follow the change. It is
+            ' emptied, not replaced: a new table rebound to the grid left the grid without columns.
+            dsBase.Tables("CoProductos").Clear()
             daProd.Fill(dsBase, "Productos")
             daFicha.Fill(dsBase, "CoProductos")
             dgvList.DataSource = dsBase.Tables("CoProductos").DefaultView
+            ' The refilled grid is put on the saved product.
+            For Each fila As DataGridViewRow In dgvList.Rows
+                If fila.Cells("Codigo").Value = regProd.Codigo Then dgvList.CurrentCell = fila.Cells(1)
+            Next
 
             mFichaChange = False
             mFichaNew = False
@@ -478,6 +481,7 @@ Public Class frmFraFichaProductos
 
     Private Sub EliminarDatos()
         Dim vRow As DataRow
+        Dim fila As Integer
         Try
             If mFichaNew Then
                 Exit Sub
@@ -500,13 +504,14 @@ Public Class frmFraFichaProductos
             End If
 
             regProd.Prod_Id = dgvList("Prod_Id", dgvList.CurrentCell.RowIndex).Value
+            fila = dgvList.CurrentCell.RowIndex
 
             vRow = dsBase.Tables("Productos").Select("Prod_Id=" & regProd.Prod_Id).ElementAt(0)
             ' Delete only marks the row, and Update then sends the DELETE.
             vRow.Delete()
             daProd.Update(dsBase, "Productos")
 
-            dsBase.Tables.Remove("CoProductos")
+            dsBase.Tables("CoProductos").Clear()
             daProd.Fill(dsBase, "Productos")
             daFicha.Fill(dsBase, "CoProductos")
             dgvList.DataSource = dsBase.Tables("CoProductos").DefaultView
@@ -515,6 +520,8 @@ Public Class frmFraFichaProductos
             mFichaNew = False
 
             If dgvList.RowCount > 0 Then
+                ' The refilled grid goes back to the deleted row's place.
+                dgvList.CurrentCell = dgvList(1, Math.Min(fila, dgvList.RowCount - 1))
                 dgvList.Rows(dgvList.CurrentCell.RowIndex).Selected = True
             End If
 
