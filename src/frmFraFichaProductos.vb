@@ -481,7 +481,6 @@ Public Class frmFraFichaProductos
 
     Private Sub EliminarDatos()
         Dim vRow As DataRow
-        Dim fila As Integer
         Try
             If mFichaNew Then
                 Exit Sub
@@ -504,7 +503,6 @@ Public Class frmFraFichaProductos
             End If
 
             regProd.Prod_Id = dgvList("Prod_Id", dgvList.CurrentCell.RowIndex).Value
-            fila = dgvList.CurrentCell.RowIndex
 
             vRow = dsBase.Tables("Productos").Select("Prod_Id=" & regProd.Prod_Id).ElementAt(0)
             ' Delete only marks the row, and Update then sends the DELETE.
@@ -520,8 +518,6 @@ Public Class frmFraFichaProductos
             mFichaNew = False
 
             If dgvList.RowCount > 0 Then
-                ' The refilled grid goes back to the deleted row's place.
-                dgvList.CurrentCell = dgvList(1, Math.Min(fila, dgvList.RowCount - 1))
                 dgvList.Rows(dgvList.CurrentCell.RowIndex).Selected = True
             End If
 
