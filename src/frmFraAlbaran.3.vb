@@ -348,9 +348,9 @@ Partial Public Class frmFraAlbaran
                             ' in cRec and also counted into the line's tax amount, so it reaches
                             ' tIva and tImporte.
                             If mregAlb.RIva_Id = 2 Then
-                                LIva(iRow).cRec += (CIva * LIva(iRow).Rec / 100)
-                                LIva(iRow).cRec = FormatNum(LIva(iRow).cRec, 2, True)
-                                CIvaL = CIvaL + LIva(iRow).cRec
+                                Dim cRecL As Double = FormatNum(CIva * LIva(iRow).Rec / 100, 2, True)
+                                LIva(iRow).cRec += cRecL
+                                CIvaL = CIvaL + cRecL
                             End If
                         End If
                     Next
