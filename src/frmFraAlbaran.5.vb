@@ -17,9 +17,6 @@ Partial Public Class frmFraAlbaran
 
         '.. Comprobar : que exista el albaran y el cliente
         mAlbNumero = ValCDbl(txtNumFra.Text)
-        ' mAlb is the number the note had when loaded; comparing it with the typed number detects
-        ' a renumbering.
-        mAlb = ValCDbl(mregAlb.numero)
         If mAlbNumero = 0 Then
             MsgBox("Numero de Albaran no valido.")
             Exit Sub
@@ -178,6 +175,9 @@ Partial Public Class frmFraAlbaran
             Else
 
                 '... Albaran ya en BB.DD.
+                ' mAlb is the number the note has in the database (a refused save leaves
+                ' mregAlb.numero at 0); comparing it with the typed number detects a renumbering.
+                mAlb = dts.Tables("Albaranes").Rows(0)("Numero")
                 If mAlb = mAlbNumero Then
 
                     '.. El albaran no cambia de Numero
