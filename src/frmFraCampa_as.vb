@@ -524,8 +524,11 @@ Public Class frmFraCampañas
                 regCFra.Nombre = txtFicha.Text
                 fBase("Nombre") = regCFra.Nombre
                 dsBase.Tables("Campañas").Rows.Add(fBase)
-                daCampañas.Update(dsBase)
-                daCampañas.Fill(dsBase)
+                daCampañas.Update(dsBase, "Campañas")
+                ' The row added here keeps the table's own key, not the one the database gave it,
+                ' so the list is read again rather than merged.
+                dsBase.Tables("Campañas").Clear()
+                daCampañas.Fill(dsBase, "Campañas")
                 dgvList.CurrentCell = dgvList("Nombre", dgvList.RowCount - 1)
                 mFichaNew = False
                 fBase = Nothing
@@ -544,6 +547,9 @@ Public Class frmFraCampañas
                 daComandos.DeleteCommand = cmdBuilder.GetDeleteCommand
 
                 daComandos.MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey
+                ' The lines of a campaign saved before are dropped, so only this campaign's rows
+                ' are reused.
+                If Not IsNothing(dsBase.Tables("CDFra")) Then dsBase.Tables.Remove("CDFra")
                 daComandos.FillSchema(dsBase, SchemaType.Source, "CDFra")
                 daComandos.Fill(dsBase, "CDFra")
 
@@ -660,8 +666,8 @@ Public Class frmFraCampañas
             End If
             oComand.ExecuteNonQuery()
             dsBase.Tables("Campañas").Rows(dgvList.CurrentCell.RowIndex()).Delete()
-            daCampañas.Update(dsBase)                                   'Actualizamos la tabla principal
-            daCampañas.Fill(dsBase)
+            daCampañas.Update(dsBase, "Campañas")                       'Actualizamos la tabla principal
+            daCampañas.Fill(dsBase, "Campañas")
             dgvList.Rows(dgvList.CurrentCell.RowIndex()).Selected = True
             MostrarDatos()
         Catch ex As Exception
