@@ -272,6 +272,7 @@ Partial Public Class frmFraAlbaran
                         Next
                     End If
                 Next
+                Recalcular()
                 ds.Tables.Clear()
                 ds = Nothing
                 da = Nothing

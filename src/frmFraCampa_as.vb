@@ -101,8 +101,8 @@ Public Class frmFraCampañas
         dgvDetalles.AllowUserToResizeColumns = False
         dgvDetalles.AllowUserToResizeRows = False
 
-        ' These column names are used as keys throughout the form. Doc, Fam_Id, Prod_Id and Iva_Id
-        ' are hidden but carry the values that are saved.
+        ' These column names are used as keys throughout the form. Fam_Id, Prod_Id and Iva_Id are
+        ' hidden but carry the values that are saved.
         dgvDetalles.Columns.Add("LineaAlb", "Nº")
         dgvDetalles.Columns.Add("Doc", "Doc")
         dgvDetalles.Columns.Add("Fam_Id", "Fam_Id")
@@ -118,7 +118,7 @@ Public Class frmFraCampañas
         dgvDetalles.Columns.Add("Iva", "Iva")
 
         dgvDetalles.Columns("LineaAlb").Width = 25
-        dgvDetalles.Columns("Doc").Visible = False
+        dgvDetalles.Columns("Doc").Width = 25
         dgvDetalles.Columns("Fam_Id").Visible = False
         dgvDetalles.Columns("Fam").Width = 50
         dgvDetalles.Columns("Prod_Id").Visible = False
@@ -580,6 +580,7 @@ Public Class frmFraCampañas
                         bUpd = True
                         fBase = dsBase.Tables("CDFra").Rows(iPos)
                         fBase("Linea") = dgvDetalles("LineaAlb", s).Value
+                        fBase("Doc") = dgvDetalles("Doc", s).Value
                         fBase("Fam_Id") = dgvDetalles("Fam_Id", s).Value
                         fBase("Prod_Id") = dgvDetalles("Prod_Id", s).Value
                         fBase("Concepto") = dgvDetalles("Concepto", s).Value
@@ -605,6 +606,7 @@ Public Class frmFraCampañas
                         bUpd = False
                         fBase = dsBase.Tables("CDFra").NewRow()
                         fBase("Linea") = dgvDetalles("LineaAlb", s).Value
+                        fBase("Doc") = dgvDetalles("Doc", s).Value
                         fBase("Fam_Id") = dgvDetalles("Fam_Id", s).Value
                         fBase("Prod_Id") = dgvDetalles("Prod_Id", s).Value
                         fBase("Concepto") = dgvDetalles("Concepto", s).Value
