@@ -21,9 +21,6 @@ Partial Public Class frmFraAlbaran
         '
         ' Carga formulario
         '
-        ' Under Mono, setting MdiParent loads the form a second time; that pass must not add the
-        ' columns and the handlers again.
-        If Me.MdiParent Is MDIFra Then Exit Sub
         Me.MdiParent = MDIFra
         Me.WindowState = FormWindowState.Maximized
         ' Only one cell is selected at a time, and rows can't be added or resized. The line count

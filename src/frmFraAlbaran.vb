@@ -9,6 +9,10 @@ Partial Public Class frmFraAlbaran
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Sub New()
         InitializeComponent()
+        ' The parent is set before the window exists: under Mono, setting it in Load makes the
+        ' window again, loads the form twice and leaves a stale window that ends the program when
+        ' the form closes.
+        Me.MdiParent = MDIFra
     End Sub
 
     'Form reemplaza a Dispose para limpiar la lista de componentes.
