@@ -111,7 +111,7 @@ Public Class AlbaranesTests
         Return Global.WindowsApplication1.My.MyProject.Forms.frmFraListados
     End Function
 
-    ''' <summary>Un albarán nuevo con el cliente del régimen dado y el producto en la fila dada.</summary>
+    ''' <summary>Un albarán nuevo con el cliente del régimen dado, elegido en su lista.</summary>
     Private Shared Function NuevoAlbaran(ByVal regimen As Integer) As frmFraAlbaran
         Dim f As New frmFraAlbaran()
         f.Show()
