@@ -101,8 +101,8 @@ Public Class frmFraCampañas
         dgvDetalles.AllowUserToResizeColumns = False
         dgvDetalles.AllowUserToResizeRows = False
 
-        ' These column names are used as keys throughout the form. Doc, Fam_Id, Prod_Id and Iva_Id
-        ' are hidden but carry the values that are saved.
+        ' These column names are used as keys throughout the form. Fam_Id, Prod_Id and Iva_Id are
+        ' hidden but carry the values that are saved.
         dgvDetalles.Columns.Add("LineaAlb", "Nº")
         dgvDetalles.Columns.Add("Doc", "Doc")
         dgvDetalles.Columns.Add("Fam_Id", "Fam_Id")
@@ -118,7 +118,7 @@ Public Class frmFraCampañas
         dgvDetalles.Columns.Add("Iva", "Iva")
 
         dgvDetalles.Columns("LineaAlb").Width = 25
-        dgvDetalles.Columns("Doc").Visible = False
+        dgvDetalles.Columns("Doc").Width = 25
         dgvDetalles.Columns("Fam_Id").Visible = False
         dgvDetalles.Columns("Fam").Width = 50
         dgvDetalles.Columns("Prod_Id").Visible = False
@@ -524,8 +524,11 @@ Public Class frmFraCampañas
                 regCFra.Nombre = txtFicha.Text
                 fBase("Nombre") = regCFra.Nombre
                 dsBase.Tables("Campañas").Rows.Add(fBase)
-                daCampañas.Update(dsBase)
-                daCampañas.Fill(dsBase)
+                daCampañas.Update(dsBase, "Campañas")
+                ' The row added here keeps the table's own key, not the one the database gave it,
+                ' so the list is read again rather than merged.
+                dsBase.Tables("Campañas").Clear()
+                daCampañas.Fill(dsBase, "Campañas")
                 dgvList.CurrentCell = dgvList("Nombre", dgvList.RowCount - 1)
                 mFichaNew = False
                 fBase = Nothing
@@ -544,6 +547,9 @@ Public Class frmFraCampañas
                 daComandos.DeleteCommand = cmdBuilder.GetDeleteCommand
 
                 daComandos.MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey
+                ' The lines of a campaign saved before are dropped, so only this campaign's rows
+                ' are reused.
+                If Not IsNothing(dsBase.Tables("CDFra")) Then dsBase.Tables.Remove("CDFra")
                 daComandos.FillSchema(dsBase, SchemaType.Source, "CDFra")
                 daComandos.Fill(dsBase, "CDFra")
 
@@ -574,6 +580,7 @@ Public Class frmFraCampañas
                         bUpd = True
                         fBase = dsBase.Tables("CDFra").Rows(iPos)
                         fBase("Linea") = dgvDetalles("LineaAlb", s).Value
+                        fBase("Doc") = dgvDetalles("Doc", s).Value
                         fBase("Fam_Id") = dgvDetalles("Fam_Id", s).Value
                         fBase("Prod_Id") = dgvDetalles("Prod_Id", s).Value
                         fBase("Concepto") = dgvDetalles("Concepto", s).Value
@@ -599,6 +606,7 @@ Public Class frmFraCampañas
                         bUpd = False
                         fBase = dsBase.Tables("CDFra").NewRow()
                         fBase("Linea") = dgvDetalles("LineaAlb", s).Value
+                        fBase("Doc") = dgvDetalles("Doc", s).Value
                         fBase("Fam_Id") = dgvDetalles("Fam_Id", s).Value
                         fBase("Prod_Id") = dgvDetalles("Prod_Id", s).Value
                         fBase("Concepto") = dgvDetalles("Concepto", s).Value
@@ -660,8 +668,8 @@ Public Class frmFraCampañas
             End If
             oComand.ExecuteNonQuery()
             dsBase.Tables("Campañas").Rows(dgvList.CurrentCell.RowIndex()).Delete()
-            daCampañas.Update(dsBase)                                   'Actualizamos la tabla principal
-            daCampañas.Fill(dsBase)
+            daCampañas.Update(dsBase, "Campañas")                       'Actualizamos la tabla principal
+            daCampañas.Fill(dsBase, "Campañas")
             dgvList.Rows(dgvList.CurrentCell.RowIndex()).Selected = True
             MostrarDatos()
         Catch ex As Exception
