@@ -6,7 +6,7 @@ Partial Public Class frmFraFactura
 
 #Region "Calcular Importes"
     Private Sub Recalcular()
-        Dim cm, cd, cc, ip As Double
+        Dim cm, cd, cc, cr, ip As Double
         Dim ci As DataGridViewRow
         Dim i As Integer
         cm = 0.0
@@ -49,9 +49,9 @@ Partial Public Class frmFraFactura
                             LIva(i).civa += cc
                             ' The surcharge applies only when the invoice's VAT regime id is 2.
                             If mregFra.RIva_Id = 2 Then
-                                LIva(i).crec += cm * LIva(i).Rec / 100
-                                LIva(i).crec = FormatNum(LIva(i).crec, 2)
-                                cc += LIva(i).crec
+                                cr = FormatNum(cm * LIva(i).Rec / 100, 2)
+                                LIva(i).crec += cr
+                                cc += cr
                             End If
                         End If
                     Next

@@ -1000,6 +1000,7 @@ Module modSyroRex
                     .fecha = DR("Fecha")
                     .FP_Id = DR("FP_Id")
                     .Cl_Id = DR("Cl_Id")
+                    .RIva_Id = DR("RIva_Id")
                 End With
                 DR = Nothing
                 ' A note can only join an invoice of the same customer.
@@ -1901,6 +1902,21 @@ exising3:
             d = New OleDbCommand(strDato, ConexionConBD)
             regFra.Fra_Id = ValCDbl(d.ExecuteScalar())
             d.Dispose()
+            ' The receipts and the recargo below need the invoice's own number, client, date, FP
+            ' and régimen.
+            DA = New OleDbDataAdapter("SELECT * FROM Facturas WHERE Fra_Id = ?", ConexionConBD)
+            DA.SelectCommand.Parameters.AddWithValue("Fra_Id", regFra.Fra_Id)
+            DA.Fill(DS, "Fra")
+            DR = DS.Tables("Fra").Rows(0)
+            With regFra
+                .numero = DR("Numero")
+                .fecha = DR("Fecha")
+                .Cl_Id = DR("Cl_Id")
+                .FP_Id = DR("FP_Id")
+                .RIva_Id = DR("RIva_Id")
+            End With
+            DS.Tables.Remove("Fra")
+            DA.Dispose()
             strDato = "SELECT * FROM Detalles WHERE Fra_Id = " & regFra.Fra_Id
             DAd = New OleDbDataAdapter(strDato, ConexionConBD)
             DAd.MissingSchemaAction = MissingSchemaAction.AddWithKey

@@ -1,0 +1,274 @@
+''' <summary>
+''' Facturas: la ventana de Facturas, Facturar Albaranes, Facturar/Quitar desde la ventana de
+''' Albaranes, y lo que dejan FacturarAlbaran, QuitFacturarAlbaran y los Eliminar.
+''' </summary>
+Public Class FacturasTests
+
+    ' Iva 2 = 21 % con recargo 5,2; Iva 3 = 10 % con 1,4. FP 2 = tres plazos a 30 días, FP 3 =
+    ' dos plazos mensuales. Cliente 1 régimen normal con FP 2, cliente 2 recargo con Contado.
+    Private Shared Sub Sembrar()
+        BaseDePrueba.Nueva()
+        For Each s As String In {
+            "INSERT INTO Iva (Iva_Id, Nombre, Iva, Rec) VALUES (2, 'General', 21, 5.2)",
+            "INSERT INTO Iva (Iva_Id, Nombre, Iva, Rec) VALUES (3, 'Reducido', 10, 1.4)",
+            "INSERT INTO FP (FP_Id, Nombre, Plazos, PDias, MDias, DM) VALUES (2, '30-60-90', 3, 30, 30, 'D')",
+            "INSERT INTO FP (FP_Id, Nombre, Plazos, PDias, MDias, DM) VALUES (3, 'Meses', 2, 1, 1, 'M')",
+            "INSERT INTO Familias (Fam_Id, Nombre, Nemo) VALUES (2, 'PROD', 'PR')",
+            "INSERT INTO Productos VALUES (2, 'TOR000000', 'Tornillo', 1, 10, 0, 2, 2)",
+            "INSERT INTO Clientes (Cl_Id, Codigo, Nombre, Direccion, CodPostal, Poblacion, Provincia, NIF, Telefono1, Telefono2, Banco, FP_Id, RIva_Id, ObservAlb, ObservFra) VALUES (1, 'ANA000000', 'Ana', 'C/ 1', '28001', 'Madrid', 'Madrid', '1A', '', '', '', 2, 1, '', '')",
+            "INSERT INTO Clientes (Cl_Id, Codigo, Nombre, Direccion, CodPostal, Poblacion, Provincia, NIF, Telefono1, Telefono2, Banco, FP_Id, RIva_Id, ObservAlb, ObservFra) VALUES (2, 'REC000000', 'Ramon', 'C/ 2', '28002', 'Madrid', 'Madrid', '2B', '', '', '', 1, 2, '', '')"}
+            BaseDePrueba.Sql(s)
+        Next
+        modSyroRex.AbrirBaseDatos()
+    End Sub
+
+    ' Un albarán guardado, sin facturar: cada línea es (Iva_Id, Importe).
+    Private Shared Sub Albaran(ByVal numero As Long, ByVal fecha As Date, ByVal cliente As Long, ByVal ParamArray lineas()() As Double)
+        Dim fp As Long = If(cliente = 1, 2, 1)
+        Dim total As Double = 0
+        For Each l As Double() In lineas
+            total += l(1)
+        Next
+        BaseDePrueba.Sql("INSERT INTO Albaranes (Numero, Fecha, Cl_Id, Base, IVA, CuotaIVA, Importe, FP_Id, RIva_Id, FraNum) VALUES (" &
+                         numero & ", '" & fecha.ToString("yyyy-MM-dd") & " 00:00:00', " & cliente & ", 0, 0, 0, " & Str(total) & ", " & fp & ", " & cliente & ", 0)")
+        Dim id As Object = BaseDePrueba.Sql("SELECT Alb_Id FROM Albaranes WHERE Numero = " & numero)
+        For i As Integer = 0 To lineas.Length - 1
+            BaseDePrueba.Sql("INSERT INTO Detalles (Alb_Id, LineaAlb, Doc, Fam_Id, Prod_Id, Concepto, Unidades, Precio, Dto, Importe, Iva_Id) VALUES (" &
+                             id & ", " & (i + 1) & ", 'T', 2, 2, 'Tornillo', 1, " & Str(lineas(i)(1)) & ", 0, " & Str(lineas(i)(1)) & ", " & lineas(i)(0) & ")")
+        Next
+    End Sub
+
+    Private Shared Function Facturar(ByVal numAlb As Long, Optional ByVal numFra As Long = 0, Optional ByVal tipo As FechaFra = FechaFra.FechaAlbaran, Optional ByVal fecha As Date = Nothing) As Long
+        modSyroRex.FacturarAlbaran(numAlb, numFra, tipo, fecha, False, False, True, False)
+        Return numFra
+    End Function
+
+    Private Shared Function Num(ByVal consulta As String) As Double
+        Return Math.Round(CDbl(BaseDePrueba.Sql(consulta)), 2)
+    End Function
+
+    ' Un clic en un botón. PerformClick no hace nada en una ventana hija de un MDIFra que no se
+    ' muestra en las pruebas, así que se llama a lo mismo que llama el clic.
+    Private Shared Sub Pulsar(ByVal b As Button)
+        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b, {EventArgs.Empty})
+    End Sub
+
+    ' Lo mismo para un botón de barra: lo que recibe la barra al pulsarlo.
+    Private Shared Sub Pulsar(ByVal b As ToolStripItem)
+        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b.Owner, {New ToolStripItemClickedEventArgs(b)})
+    End Sub
+
+    ' Elige la fila de un diálogo modal (listado o ficha) con su botón Aceptar, como el usuario.
+    Private Shared Sub Elegir(ByVal dialogo As Form, ByVal rejilla As DataGridView, ByVal aceptar As ToolStripItem, ByVal fila As Integer)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               If Not dialogo.Visible OrElse rejilla.RowCount <= fila Then Return
+                               t.Stop()
+                               rejilla.CurrentCell = rejilla.Rows(fila).Cells(rejilla.FirstDisplayedScrollingColumnIndex)
+                               Pulsar(aceptar)
+                           End Sub
+        t.Start()
+    End Sub
+
+    ' Una línea de producto tecleada: el listado de productos llena la fila y Unidades se edita.
+    Private Shared Sub Linea(ByVal f As frmFraFactura, ByVal fila As Integer, ByVal ivaId As Integer, ByVal iva As Double, ByVal precio As Double)
+        Dim g As DataGridView = f.dgvDetalles
+        g("Fam_Id", fila).Value = 2 : g("Fam", fila).Value = "PROD" : g("Prod_Id", fila).Value = 2
+        g("Codigo", fila).Value = "TOR000000" : g("Concepto", fila).Value = "Tornillo"
+        g("Precio", fila).Value = precio : g("Dto", fila).Value = 0 : g("Iva_Id", fila).Value = ivaId : g("Iva", fila).Value = iva
+        g.CurrentCell = g("Unidades", fila)
+        g.BeginEdit(False)
+        g.EditingControl.Text = "1"
+        g.EndEdit()
+    End Sub
+
+    Private Shared Function FacturaNueva(ByVal filaCliente As Integer) As frmFraFactura
+        Dim f As New frmFraFactura()
+        f.Show()
+        Elegir(Global.WindowsApplication1.My.MyProject.Forms.frmFraFichaClientes, Global.WindowsApplication1.My.MyProject.Forms.frmFraFichaClientes.dgvList, Global.WindowsApplication1.My.MyProject.Forms.frmFraFichaClientes.mnuFichaAceptar, filaCliente)
+        Pulsar(f.btnListClientes)
+        Return f
+    End Function
+
+    '---------------------------------------------------------------- trabajos
+
+    <Fact>
+    Public Sub FacturaNuevaConSusLineasRecargoYRecibosSeGuarda()
+        Sembrar()
+        Dim f As frmFraFactura = FacturaNueva(1)        ' Ramon, recargo, Contado
+        f.chkVtos.Checked = True
+        Linea(f, 0, 2, 21, 10)
+        Linea(f, 1, 2, 21, 10)
+        Assert.Equal("5,24", f.lblIva.Text)
+        Pulsar(f.mnuFichaGuardar)
+        Assert.Equal(25.24, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
+        Assert.Equal(2L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Fra_Id = 1"))
+        Assert.Equal(25.24, Num("SELECT Importe FROM Recibos WHERE Fra_Id = 1 AND Numero = 'FRA 0001' AND Cl_Id = 2"))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AñadirYQuitarUnAlbaranDejanLaFacturaComoEstaba()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 1, 10), 1, {2, 100})
+        Dim f As frmFraFactura = FacturaNueva(0)        ' Ana, tres plazos
+        f.chkVtos.Checked = True
+        Linea(f, 0, 2, 21, 10)
+        Pulsar(f.mnuFichaGuardar)
+        Dim antes As String = CStr(BaseDePrueba.Sql("SELECT group_concat(Importe || ' ' || Vto, '|') FROM Recibos"))
+
+        f.chkVtos.Checked = True
+        Dim l As frmFraListados = Global.WindowsApplication1.My.MyProject.Forms.frmFraListados
+        Elegir(l, l.dgvListados, l.mnuFichaAceptar, 0)
+        Pulsar(f.btnAñadirAlbaran)
+        Assert.Equal(1.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 1"))
+        Assert.Equal("Albaran 1 de 10/01/" & Now.Year, f.dgvDetalles("Concepto", 0).Value)
+        Assert.Equal(133.1, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
+        Assert.Equal(133.1, Num("SELECT sum(Importe) FROM Recibos"))
+
+        f.dgvAlbaranes.CurrentCell = f.dgvAlbaranes("Numero", 0)
+        Pulsar(f.btnQuitarAlbaran)
+        Assert.Equal(0.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 1"))
+        Assert.Equal(12.1, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
+        Assert.Equal(antes, CStr(BaseDePrueba.Sql("SELECT group_concat(Importe || ' ' || Vto, '|') FROM Recibos")))
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Concepto LIKE 'Albaran%'"))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FacturarYQuitarDesdeLaVentanaDeAlbaranes()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 2, 1), 2, {2, 100})
+        Dim a As New frmFraAlbaran()
+        a.Show()
+        Dim l As frmFraListados = Global.WindowsApplication1.My.MyProject.Forms.frmFraListados
+        Elegir(l, l.dgvListados, l.mnuFichaAceptar, 0)
+        Pulsar(a.ToolStripButton15)              ' Abrir
+        Pulsar(a.ToolStripButton22)              ' Facturar Albaran
+        Assert.Equal(1.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 1"))
+        Assert.Equal(126.6, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
+        Pulsar(a.ToolStripButton11)              ' Quitar
+        Assert.Equal(0.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 1"))
+        a.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FacturarAlbaranesAgrupaPorClienteYNumeraDesdeElDado()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 3, 1), 1, {1, 10})
+        Albaran(2, DateSerial(Now.Year, 3, 2), 2, {1, 20})
+        Albaran(3, DateSerial(Now.Year, 3, 3), 1, {1, 30})
+        Dim f As New frmFraFacturarAlbaranes()
+        f.Show()
+        f.chkNoFacturados.Checked = True
+        Pulsar(f.btnMostrar)
+        Assert.Equal("60,00", f.lblImporte.Text)
+        f.chkNumFactura.Checked = True
+        f.txtNumFactura.Text = "10"
+        f.chkAgruparClientes.Checked = True
+        Pulsar(f.btnFacturarAlbaranes)
+        Assert.Equal("10 11 10", CStr(BaseDePrueba.Sql("SELECT group_concat(FraNum, ' ') FROM (SELECT FraNum FROM Albaranes ORDER BY Numero)")))
+        Assert.Equal(40.0, Num("SELECT Importe FROM Facturas WHERE Numero = 10"))
+        Assert.Equal(2, f.dgvFacturas.RowCount)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub UnAlbaranYaFacturadoEnLaListaNoLlevaLosSiguientesAOtraFactura()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 3, 1), 1, {1, 10})
+        Albaran(2, DateSerial(Now.Year, 3, 2), 1, {1, 20})
+        Albaran(3, DateSerial(Now.Year, 3, 3), 1, {1, 30})
+        Facturar(1)                                     ' factura 1
+        Dim f As New frmFraFacturarAlbaranes()
+        f.Show()
+        f.chkNoFacturados.Checked = False
+        Pulsar(f.btnMostrar)
+        f.chkNumFactura.Checked = True
+        f.txtNumFactura.Text = "5"
+        f.chkAgruparClientes.Checked = False
+        Pulsar(f.btnFacturarAlbaranes)
+        Assert.Equal("1 5 6", CStr(BaseDePrueba.Sql("SELECT group_concat(FraNum, ' ') FROM (SELECT FraNum FROM Albaranes ORDER BY Numero)")))
+        f.Close()
+    End Sub
+
+    '---------------------------------------------------------------- reglas
+
+    <Fact>
+    Public Sub LasTresReglasDeFecha()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 4, 10), 1, {1, 10})
+        Albaran(2, DateSerial(Now.Year, 4, 5), 1, {1, 10})
+        Albaran(3, DateSerial(Now.Year, 4, 20), 1, {1, 10})
+        Albaran(4, DateSerial(Now.Year, 4, 21), 1, {1, 10})
+        Facturar(1)                                                                   ' su fecha
+        Facturar(2, 0, FechaFra.FechaAlbaran)                                         ' nunca antes de la última
+        Facturar(3, 0, FechaFra.FechaIntro, DateSerial(Now.Year, 4, 25))              ' la tecleada
+        Facturar(4, 0, FechaFra.FechaUltimaFactura)                                   ' la última si es posterior
+        Assert.Equal(Now.Year & "-04-10|" & Now.Year & "-04-10|" & Now.Year & "-04-25|" & Now.Year & "-04-25",
+                     CStr(BaseDePrueba.Sql("SELECT group_concat(substr(Fecha, 1, 10), '|') FROM (SELECT Fecha FROM Facturas ORDER BY Numero)")))
+    End Sub
+
+    <Fact>
+    Public Sub IvaYRecargoPorTipoSegunElRegimenTambienAlRefacturar()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 5, 1), 2, {2, 10}, {2, 10}, {3, 10})
+        Albaran(2, DateSerial(Now.Year, 5, 1), 1, {2, 10}, {3, 10})
+        Facturar(1)
+        Facturar(2)
+        ' 2 x (2,10 + 0,52) + (1,00 + 0,14); sin recargo 2,10 + 1,00
+        Assert.Equal(6.38, Num("SELECT CuotaIVA FROM Facturas WHERE Numero = 1"))
+        Assert.Equal(3.1, Num("SELECT CuotaIVA FROM Facturas WHERE Numero = 2"))
+        Facturar(1)                                     ' como al guardar el albarán facturado
+        Assert.Equal(36.38, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
+        Assert.Equal(36.38, Num("SELECT Importe FROM Recibos WHERE Fra_Id = 1"))
+    End Sub
+
+    <Fact>
+    Public Sub RecibosPorFormaDePagoElUltimoSeLlevaElResto()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 1, 31), 1, {1, 100})
+        Facturar(1)
+        Assert.Equal("33.33 " & Now.Year & "-03-02|33.33 " & Now.Year & "-04-01|33.34 " & Now.Year & "-05-01",
+                     CStr(BaseDePrueba.Sql("SELECT group_concat(Importe || ' ' || substr(Vto, 1, 10), '|') FROM (SELECT * FROM Recibos ORDER BY NPlazo)")))
+        BaseDePrueba.Sql("UPDATE Facturas SET FP_Id = 3")
+        Facturar(1)
+        Assert.Equal("50.0 " & Now.Year & "-02-28|50.0 " & Now.Year & "-03-28",
+                     CStr(BaseDePrueba.Sql("SELECT group_concat(Importe || ' ' || substr(Vto, 1, 10), '|') FROM (SELECT * FROM Recibos ORDER BY NPlazo)")))
+    End Sub
+
+    <Fact>
+    Public Sub QuitarElUltimoAlbaranRehaceLosRecibosConLosDatosDeLaFactura()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 6, 1), 2, {2, 100})
+        Facturar(1)
+        modSyroRex.QuitFacturarAlbaran(1, True)
+        Assert.Equal(1L, BaseDePrueba.Sql("SELECT count(*) FROM Recibos WHERE Numero = 'FRA 0001' AND Cl_Id = 2 AND Vto = '" & Now.Year & "-06-01 00:00:00' AND Importe = 0"))
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Fra_Id IS NOT NULL OR Concepto LIKE 'Albaran%'"))
+    End Sub
+
+    <Fact>
+    Public Sub LoQueDejaCadaEliminar()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 7, 1), 1, {1, 10})
+        Albaran(2, DateSerial(Now.Year, 7, 1), 1, {1, 20})
+        Albaran(3, DateSerial(Now.Year, 7, 2), 1, {1, 40})
+        Albaran(4, DateSerial(Now.Year, 7, 3), 1, {1, 80})
+        Facturar(1) : Facturar(2, 1)                    ' factura 1: albaranes 1 y 2
+        Facturar(3)                                     ' factura 2
+        Facturar(4)                                     ' factura 3
+        modSyroRex.EliminarAlbaran(2, 0)                ' sale de la factura 1 y se borra
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Albaranes WHERE Numero = 2"))
+        Assert.Equal(10.0, Num("SELECT sum(Importe) FROM Recibos WHERE Numero = 'FRA 0001'"))
+        modSyroRex.EliminarFactura(2, 0, True)          ' el albarán 3 queda sin facturar
+        Assert.Equal(0.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 3"))
+        Assert.Equal(1L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Alb_Id = (SELECT Alb_Id FROM Albaranes WHERE Numero = 3) AND Fra_Id IS NULL"))
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Recibos WHERE Numero = 'FRA 0002'"))
+        modSyroRex.EliminarFacturaAlbaranes(3, 0, False) ' se lleva el albarán 4, deja sus recibos
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Albaranes WHERE Numero = 4"))
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Facturas WHERE Numero = 3"))
+        Assert.Equal(3L, BaseDePrueba.Sql("SELECT count(*) FROM Recibos WHERE Numero = 'FRA 0003'"))
+        Assert.Equal(3L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles"))
+    End Sub
+
+End Class
