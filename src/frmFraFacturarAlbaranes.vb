@@ -323,10 +323,11 @@ Public Class frmFraFacturarAlbaranes
 
         dgvFacturas.Rows.Clear()
 
-        ' Every row now in the grid is marked for invoicing, whatever its checkbox showed, so the
-        ' filter from Mostrar decides which notes get invoiced.
+        ' Every row now in the grid not yet invoiced is marked for invoicing, whatever its checkbox
+        ' showed, so the filter from Mostrar decides which notes get invoiced. An invoiced note would
+        ' hand its own invoice number back through NumFra and move the next notes onto it.
         For Each Fila In dsBase.Tables("Albaranes").Rows
-            Fila("Sel") = True
+            Fila("Sel") = (ValCDbl(Fila("FraNum")) = 0)
         Next
 
         'Hacer hasta que haya albaranes por facturar

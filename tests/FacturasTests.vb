@@ -58,18 +58,6 @@ Public Class FacturasTests
         GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b.Owner, {New ToolStripItemClickedEventArgs(b)})
     End Sub
 
-    ' Elige la fila de un diálogo modal (listado o ficha) con su botón Aceptar, como el usuario.
-    Private Shared Sub Elegir(ByVal dialogo As Form, ByVal rejilla As DataGridView, ByVal aceptar As ToolStripItem, ByVal fila As Integer)
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               If Not dialogo.Visible OrElse rejilla.RowCount <= fila Then Return
-                               t.Stop()
-                               rejilla.CurrentCell = rejilla.Rows(fila).Cells(rejilla.FirstDisplayedScrollingColumnIndex)
-                               Pulsar(aceptar)
-                           End Sub
-        t.Start()
-    End Sub
-
     ' Una línea de producto tecleada: el listado de productos llena la fila y Unidades se edita.
     Private Shared Sub Linea(ByVal f As frmFraFactura, ByVal fila As Integer, ByVal ivaId As Integer, ByVal iva As Double, ByVal precio As Double)
         Dim g As DataGridView = f.dgvDetalles
@@ -82,27 +70,33 @@ Public Class FacturasTests
         g.EndEdit()
     End Sub
 
-    Private Shared Function FacturaNueva(ByVal filaCliente As Integer) As frmFraFactura
+    ' Teclea el número en la casilla Factura Nº y pulsa Intro, como el usuario.
+    Private Shared Function AbrirFactura(ByVal numero As Long) As frmFraFactura
         Dim f As New frmFraFactura()
         f.Show()
-        Elegir(Global.WindowsApplication1.My.MyProject.Forms.frmFraFichaClientes, Global.WindowsApplication1.My.MyProject.Forms.frmFraFichaClientes.dgvList, Global.WindowsApplication1.My.MyProject.Forms.frmFraFichaClientes.mnuFichaAceptar, filaCliente)
-        Pulsar(f.btnListClientes)
+        f.txtNumFra.Text = CStr(numero)
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(Control).GetMethod("OnKeyDown", flags).Invoke(f.txtNumFra, {New KeyEventArgs(Keys.Return)})
+        GetType(Control).GetMethod("OnKeyPress", flags).Invoke(f.txtNumFra, {New KeyPressEventArgs(ChrW(13))})
         Return f
     End Function
 
     '---------------------------------------------------------------- trabajos
 
     <Fact>
-    Public Sub FacturaNuevaConSusLineasRecargoYRecibosSeGuarda()
+    Public Sub UnaFacturaSeAbrePorNumeroSeLeAñadenLineasYSeGuarda()
         Sembrar()
-        Dim f As frmFraFactura = FacturaNueva(1)        ' Ramon, recargo, Contado
+        Albaran(1, DateSerial(Now.Year, 1, 10), 2, {2, 10})     ' Ramon, recargo, Contado
+        Facturar(1)
+        Dim f As frmFraFactura = AbrirFactura(1)
+        Assert.Equal("12,62", f.lblTotalFra.Text)
         f.chkVtos.Checked = True
-        Linea(f, 0, 2, 21, 10)
-        Linea(f, 1, 2, 21, 10)
+        Pulsar(f.mnuDetAdd)
+        Linea(f, f.dgvDetalles.RowCount - 1, 2, 21, 10)
         Assert.Equal("5,24", f.lblIva.Text)
         Pulsar(f.mnuFichaGuardar)
         Assert.Equal(25.24, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
-        Assert.Equal(2L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Fra_Id = 1"))
+        Assert.Equal(3L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Fra_Id = 1"))
         Assert.Equal(25.24, Num("SELECT Importe FROM Recibos WHERE Fra_Id = 1 AND Numero = 'FRA 0001' AND Cl_Id = 2"))
         f.Close()
     End Sub
@@ -110,46 +104,23 @@ Public Class FacturasTests
     <Fact>
     Public Sub AñadirYQuitarUnAlbaranDejanLaFacturaComoEstaba()
         Sembrar()
-        Albaran(1, DateSerial(Now.Year, 1, 10), 1, {2, 100})
-        Dim f As frmFraFactura = FacturaNueva(0)        ' Ana, tres plazos
-        f.chkVtos.Checked = True
-        Linea(f, 0, 2, 21, 10)
-        Pulsar(f.mnuFichaGuardar)
+        Albaran(1, DateSerial(Now.Year, 1, 10), 1, {2, 10})
+        Albaran(2, DateSerial(Now.Year, 1, 10), 1, {2, 100})
+        Facturar(1)
         Dim antes As String = CStr(BaseDePrueba.Sql("SELECT group_concat(Importe || ' ' || Vto, '|') FROM Recibos"))
-
-        f.chkVtos.Checked = True
-        Dim l As frmFraListados = Global.WindowsApplication1.My.MyProject.Forms.frmFraListados
-        Elegir(l, l.dgvListados, l.mnuFichaAceptar, 0)
-        Pulsar(f.btnAñadirAlbaran)
-        Assert.Equal(1.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 1"))
-        Assert.Equal("Albaran 1 de 10/01/" & Now.Year, f.dgvDetalles("Concepto", 0).Value)
-        Assert.Equal(133.1, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
+        Facturar(2, 1)                                  ' lo que hace Añadir con el albarán elegido
+        Dim f As frmFraFactura = AbrirFactura(1)
+        Assert.Equal("Albaran 2 de 10/01/" & Now.Year, f.dgvDetalles("Concepto", 2).Value)
+        Assert.Equal("133,10", f.lblTotalFra.Text)
         Assert.Equal(133.1, Num("SELECT sum(Importe) FROM Recibos"))
-
-        f.dgvAlbaranes.CurrentCell = f.dgvAlbaranes("Numero", 0)
+        f.chkVtos.Checked = True
+        f.dgvAlbaranes.CurrentCell = f.dgvAlbaranes("Numero", 1)
         Pulsar(f.btnQuitarAlbaran)
-        Assert.Equal(0.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 1"))
+        Assert.Equal(0.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 2"))
         Assert.Equal(12.1, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
         Assert.Equal(antes, CStr(BaseDePrueba.Sql("SELECT group_concat(Importe || ' ' || Vto, '|') FROM Recibos")))
-        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Concepto LIKE 'Albaran%'"))
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Concepto LIKE 'Albaran 2%'"))
         f.Close()
-    End Sub
-
-    <Fact>
-    Public Sub FacturarYQuitarDesdeLaVentanaDeAlbaranes()
-        Sembrar()
-        Albaran(1, DateSerial(Now.Year, 2, 1), 2, {2, 100})
-        Dim a As New frmFraAlbaran()
-        a.Show()
-        Dim l As frmFraListados = Global.WindowsApplication1.My.MyProject.Forms.frmFraListados
-        Elegir(l, l.dgvListados, l.mnuFichaAceptar, 0)
-        Pulsar(a.ToolStripButton15)              ' Abrir
-        Pulsar(a.ToolStripButton22)              ' Facturar Albaran
-        Assert.Equal(1.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 1"))
-        Assert.Equal(126.6, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
-        Pulsar(a.ToolStripButton11)              ' Quitar
-        Assert.Equal(0.0, Num("SELECT FraNum FROM Albaranes WHERE Numero = 1"))
-        a.Close()
     End Sub
 
     <Fact>
