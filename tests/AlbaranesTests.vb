@@ -9,8 +9,8 @@ Public Class AlbaranesTests
 
     ''' <summary>Base nueva con dos tipos de Iva, dos formas de pago, dos productos y un cliente por régimen.</summary>
     Private Shared Sub BaseConDatos()
-        Arrancar()
         BaseDePrueba.Nueva()
+        BaseDePrueba.Principal()
         BaseDePrueba.Sql("INSERT INTO Iva(Nombre,Iva,Rec) VALUES ('General',21,5.2),('Reducido',10,1.4)")
         BaseDePrueba.Sql("INSERT INTO FP(Nombre,Plazos,PDias,MDias,DM) VALUES ('30-60',2,30,30,'d'),('Trimestral',3,1,1,'m')")
         BaseDePrueba.Sql("INSERT INTO Familias(Nombre,Nemo) VALUES ('FERR','FE')")
@@ -77,16 +77,6 @@ Public Class AlbaranesTests
         t.Start()
         Return t
     End Function
-
-    ''' <summary>Muestra la ventana principal una vez, como el arranque (se cierra el Acerca de y el aviso de Config.dat).</summary>
-    Private Shared Sub Arrancar()
-        Dim principal As Form = Global.WindowsApplication1.My.MyProject.Forms.MDIFra
-        If principal.Visible Then Exit Sub
-        AlAbrirse(Function() Global.WindowsApplication1.My.MyProject.Forms.frmFraAcercade, Sub(f) f.Close())
-        Dim t As Timer = Contestar(DialogResult.OK)
-        principal.Show()
-        t.Stop()
-    End Sub
 
     ''' <summary>Escribe texto en la celda como el usuario: edita, cambia el texto y termina.</summary>
     Private Shared Sub Escribir(ByVal rejilla As DataGridView, ByVal columna As String, ByVal fila As Integer, ByVal texto As String)

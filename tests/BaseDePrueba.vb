@@ -1,5 +1,6 @@
 Imports System.IO
 Imports Mono.Data.Sqlite
+Imports Formas = WindowsApplication1.My.MyProject
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -30,5 +31,29 @@ Public Module BaseDePrueba
             End Using
         End Using
     End Function
+
+    ''' <summary>
+    ''' La ventana principal como la muestra el arranque, con un Config.dat que nombra la base de
+    ''' prueba; si ya se ve, cierra sus ventanas hijas.
+    ''' </summary>
+    Public Sub Principal()
+        If Formas.Forms.MDIFra.Visible Then
+            For Each hija As Form In Formas.Forms.MDIFra.MdiChildren
+                hija.Close()
+            Next
+            Return
+        End If
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "recibos" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Using w As New IO.BinaryWriter(IO.File.Create(IO.Path.Combine(dir, "Config.dat")))
+            w.Write(modSyroRex.strArchivo)
+        End Using
+        IO.Directory.SetCurrentDirectory(dir)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub() If Formas.Forms.frmFraAcercade.Visible Then Formas.Forms.frmFraAcercade.Close()
+        t.Start()
+        Formas.Forms.MDIFra.Show()
+        t.Stop()
+    End Sub
 
 End Module

@@ -1,3 +1,4 @@
+Imports Formas = WindowsApplication1.My.MyProject
 ''' <summary>
 ''' Facturas: la ventana de Facturas, Facturar Albaranes, Facturar/Quitar desde la ventana de
 ''' Albaranes, y lo que dejan FacturarAlbaran, QuitFacturarAlbaran y los Eliminar.
@@ -72,8 +73,9 @@ Public Class FacturasTests
 
     ' Teclea el número en la casilla Factura Nº y pulsa Intro, como el usuario.
     Private Shared Function AbrirFactura(ByVal numero As Long) As frmFraFactura
-        Dim f As New frmFraFactura()
-        f.Show()
+        BaseDePrueba.Principal()
+        Formas.Forms.MDIFra.mnuFactFacturas.PerformClick()
+        Dim f As frmFraFactura = Formas.Forms.frmFraFactura
         f.txtNumFra.Text = CStr(numero)
         Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         GetType(Control).GetMethod("OnKeyDown", flags).Invoke(f.txtNumFra, {New KeyEventArgs(Keys.Return)})
@@ -129,8 +131,9 @@ Public Class FacturasTests
         Albaran(1, DateSerial(Now.Year, 3, 1), 1, {1, 10})
         Albaran(2, DateSerial(Now.Year, 3, 2), 2, {1, 20})
         Albaran(3, DateSerial(Now.Year, 3, 3), 1, {1, 30})
-        Dim f As New frmFraFacturarAlbaranes()
-        f.Show()
+        BaseDePrueba.Principal()
+        Formas.Forms.MDIFra.mnuFactFacturarAlbaranes.PerformClick()
+        Dim f As frmFraFacturarAlbaranes = Formas.Forms.frmFraFacturarAlbaranes
         f.chkNoFacturados.Checked = True
         Pulsar(f.btnMostrar)
         Assert.Equal("60,00", f.lblImporte.Text)
@@ -151,8 +154,9 @@ Public Class FacturasTests
         Albaran(2, DateSerial(Now.Year, 3, 2), 1, {1, 20})
         Albaran(3, DateSerial(Now.Year, 3, 3), 1, {1, 30})
         Facturar(1)                                     ' factura 1
-        Dim f As New frmFraFacturarAlbaranes()
-        f.Show()
+        BaseDePrueba.Principal()
+        Formas.Forms.MDIFra.mnuFactFacturarAlbaranes.PerformClick()
+        Dim f As frmFraFacturarAlbaranes = Formas.Forms.frmFraFacturarAlbaranes
         f.chkNoFacturados.Checked = False
         Pulsar(f.btnMostrar)
         f.chkNumFactura.Checked = True

@@ -39,29 +39,10 @@ Public Class RecibosTests
         For Each par As Long() In {New Long() {1, 1}, New Long() {2, 2}, New Long() {3, 3}, New Long() {4, 4}, New Long() {6, 5}}
             modSyroRex.FacturarAlbaran(par(0), par(1), FechaFra.FechaAlbaran, Now.Date, False, False, True, False)
         Next
-        Principal()
+        BaseDePrueba.Principal()
     End Sub
 
     ''' <summary>La ventana principal visible, como al arrancar: Config.dat nombra la base y la caja Acerca de se cierra.</summary>
-    Private Shared Sub Principal()
-        If Formas.Forms.MDIFra.Visible Then
-            For Each hija As Form In Formas.Forms.MDIFra.MdiChildren
-                hija.Close()
-            Next
-            Return
-        End If
-        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "recibos" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(dir)
-        Using w As New IO.BinaryWriter(IO.File.Create(IO.Path.Combine(dir, "Config.dat")))
-            w.Write(modSyroRex.strArchivo)
-        End Using
-        IO.Directory.SetCurrentDirectory(dir)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub() If Formas.Forms.frmFraAcercade.Visible Then Formas.Forms.frmFraAcercade.Close()
-        t.Start()
-        Formas.Forms.MDIFra.Show()
-        t.Stop()
-    End Sub
 
     ''' <summary>Abre la búsqueda con abrir y, ya abierta, hace doble clic en su fila fila.</summary>
     Private Shared Sub Elegir(ByVal fila As Integer, ByVal abrir As Action)
