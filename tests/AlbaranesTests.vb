@@ -45,11 +45,6 @@ Public Class AlbaranesTests
         Pulsar(boton)
     End Sub
 
-    ''' <summary>Pulsa el botón de la barra: la barra avisa su ItemClicked, al que atienden las ventanas.</summary>
-    Private Shared Sub Pulsar(ByVal boton As ToolStripItem)
-        GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(boton.Owner, New Object() {New ToolStripItemClickedEventArgs(boton)})
-    End Sub
-
     Private Shared Sub ElegirCliente(ByVal codigo As String)
         AlAbrirse(AddressOf Clientes, Sub(f) Aceptar(CType(f, frmFraFichaClientes).dgvList, "Codigo", codigo, CType(f, frmFraFichaClientes).mnuFichaAceptar))
     End Sub

@@ -56,4 +56,17 @@ Public Module BaseDePrueba
         t.Stop()
     End Sub
 
+    ''' <summary>
+    ''' Un clic en un botón de barra: la barra avisa su ItemClicked, al que atienden las ventanas
+    ''' (en Mono PerformClick no lo avisa).
+    ''' </summary>
+    Public Sub Pulsar(ByVal boton As ToolStripItem)
+        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton.Owner, New Object() {New ToolStripItemClickedEventArgs(boton)})
+    End Sub
+
+    ''' <summary>Un clic en un botón, aunque su pestaña no esté a la vista (PerformClick no hace nada entonces).</summary>
+    Public Sub Pulsar(ByVal boton As Button)
+        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, New Object() {EventArgs.Empty})
+    End Sub
+
 End Module

@@ -48,17 +48,6 @@ Public Class FacturasTests
         Return Math.Round(CDbl(BaseDePrueba.Sql(consulta)), 2)
     End Function
 
-    ' Un clic en un botón. PerformClick no hace nada en una ventana hija de un MDIFra que no se
-    ' muestra en las pruebas, así que se llama a lo mismo que llama el clic.
-    Private Shared Sub Pulsar(ByVal b As Button)
-        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b, {EventArgs.Empty})
-    End Sub
-
-    ' Lo mismo para un botón de barra: lo que recibe la barra al pulsarlo.
-    Private Shared Sub Pulsar(ByVal b As ToolStripItem)
-        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(b.Owner, {New ToolStripItemClickedEventArgs(b)})
-    End Sub
-
     ' Una línea de producto tecleada: el listado de productos llena la fila y Unidades se edita.
     Private Shared Sub Linea(ByVal f As frmFraFactura, ByVal fila As Integer, ByVal ivaId As Integer, ByVal iva As Double, ByVal precio As Double)
         Dim g As DataGridView = f.dgvDetalles
@@ -135,12 +124,12 @@ Public Class FacturasTests
         Formas.Forms.MDIFra.mnuFactFacturarAlbaranes.PerformClick()
         Dim f As frmFraFacturarAlbaranes = Formas.Forms.frmFraFacturarAlbaranes
         f.chkNoFacturados.Checked = True
-        Pulsar(f.btnMostrar)
+        f.btnMostrar.PerformClick()
         Assert.Equal("60,00", f.lblImporte.Text)
         f.chkNumFactura.Checked = True
         f.txtNumFactura.Text = "10"
         f.chkAgruparClientes.Checked = True
-        Pulsar(f.btnFacturarAlbaranes)
+        f.btnFacturarAlbaranes.PerformClick()
         Assert.Equal("10 11 10", CStr(BaseDePrueba.Sql("SELECT group_concat(FraNum, ' ') FROM (SELECT FraNum FROM Albaranes ORDER BY Numero)")))
         Assert.Equal(40.0, Num("SELECT Importe FROM Facturas WHERE Numero = 10"))
         Assert.Equal(2, f.dgvFacturas.RowCount)
@@ -158,11 +147,11 @@ Public Class FacturasTests
         Formas.Forms.MDIFra.mnuFactFacturarAlbaranes.PerformClick()
         Dim f As frmFraFacturarAlbaranes = Formas.Forms.frmFraFacturarAlbaranes
         f.chkNoFacturados.Checked = False
-        Pulsar(f.btnMostrar)
+        f.btnMostrar.PerformClick()
         f.chkNumFactura.Checked = True
         f.txtNumFactura.Text = "5"
         f.chkAgruparClientes.Checked = False
-        Pulsar(f.btnFacturarAlbaranes)
+        f.btnFacturarAlbaranes.PerformClick()
         Assert.Equal("1 5 6", CStr(BaseDePrueba.Sql("SELECT group_concat(FraNum, ' ') FROM (SELECT FraNum FROM Albaranes ORDER BY Numero)")))
         f.Close()
     End Sub

@@ -15,11 +15,6 @@ Public Class FichasTests
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Un clic en un botón de la barra (Mono no pasa PerformClick a ItemClicked).</summary>
-    Private Shared Sub Pulsar(ByVal boton As ToolStripItem)
-        GetType(ToolStrip).GetMethod("OnItemClicked", Oculto).Invoke(boton.Owner, New Object() {New ToolStripItemClickedEventArgs(boton)})
-    End Sub
-
     ''' <summary>Pulsa el botón que abre el listado y, ya abierto, acepta en él la fila dada.</summary>
     Private Shared Sub Elegir(ByVal boton As Button, ByVal fila As Integer)
         Dim reloj As New Timer() With {.Interval = 50}
