@@ -21,7 +21,9 @@ Public Class frmFraCampañas
 
     Private Sub frmFraCampañas_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Doc changes made with the document buttons stay in the DataSet until this Update. They
-        ' are written before the save prompt for the lines.
+        ' are written before the save prompt for the lines; the list's current row may still be
+        ' in edit, so its edit is ended first.
+        Me.BindingContext(dsBase, "Campañas").EndCurrentEdit()
         daCampañas.Update(dsBase, "Campañas")
         If mFichaChange = True Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo, "") = MsgBoxResult.Yes Then
@@ -599,7 +601,7 @@ Public Class frmFraCampañas
                         ' failing one are therefore already in the database when the Catch below
                         ' is reached.
                         daComandos.Update(dsBase, "CDFra")
-                        dsBase.AcceptChanges()
+                        dsBase.Tables("CDFra").AcceptChanges()
                         fBase = Nothing
                         iPos = iPos + 1
                     Else
@@ -622,7 +624,7 @@ Public Class frmFraCampañas
                         fBase("CFra_Id") = regCFra.CFra_Id
                         dsBase.Tables("CDFra").Rows.Add(fBase)
                         daComandos.Update(dsBase, "CDFra")
-                        dsBase.AcceptChanges()
+                        dsBase.Tables("CDFra").AcceptChanges()
                         fBase = Nothing
                         iPos = iPos + 1
                     End If
@@ -653,8 +655,8 @@ Public Class frmFraCampañas
     Private Sub EliminarDatos()
         Dim sSql As String
         Dim oComand As OleDb.OleDbCommand
-        ' Eliminar only acts while the lines grid has rows.
-        If dgvDetalles.RowCount = 0 Then Exit Sub
+        ' Eliminar only acts while the campaign list has a current row.
+        If dgvList.CurrentCell Is Nothing Then Exit Sub
         Try
             ' The campaign's lines are deleted before the campaign row, so no CDFra line is left
             ' pointing at a removed CFra.

@@ -235,8 +235,30 @@ Public Class AlbaranesTests
         Assert.Equal(1L, BaseDePrueba.Sql("SELECT count(*) FROM CFra"))
         Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM CDFra WHERE CFra_Id = 2"))
         Assert.Equal(1, c.dgvList.RowCount)
+        ' Una campaña sin lineas también se borra.
         Contestar(DialogResult.No)
+        Pulsar(c.mnuFichaNuevo)
+        c.txtFicha.Text = "Vacia"
+        Pulsar(c.mnuFichaGuardar)
+        c.TabControl1.SelectedIndex = 0
+        c.TabControl1.SelectedIndex = 1
+        Pulsar(c.mnuFichaEliminar)
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM CFra WHERE Nombre = 'Vacia'"))
         c.Close()
+        ' Desde el menú: Uno se activa en Albaranes, la marca sigue tras guardar sus lineas y se
+        ' escribe al salir.
+        AlAbrirse(Function() Global.WindowsApplication1.My.MyProject.Forms.frmFraCampañas,
+                  Sub(f)
+                      Dim v As frmFraCampañas = CType(f, frmFraCampañas)
+                      Pulsar(v.btnDocAlbaran)
+                      v.TabControl1.SelectedIndex = 1
+                      Escribir(v.dgvDetalles, "Unidades", 0, "3")
+                      Pulsar(v.mnuFichaGuardar)
+                      Pulsar(v.mnuFichaSalir)
+                  End Sub)
+        Global.WindowsApplication1.My.MyProject.Forms.MDIFra.mnuFactCampañas.PerformClick()
+        Assert.Equal(3.0, BaseDePrueba.Sql("SELECT Unidades FROM CDFra WHERE CFra_Id = 1 AND Linea = 1"))
+        Assert.Equal("A", BaseDePrueba.Sql("SELECT Doc FROM CFra WHERE Nombre = 'Uno'"))
     End Sub
 
     <Fact>
