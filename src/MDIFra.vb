@@ -54,10 +54,11 @@ Public Class MDIFra
             mnuListados.Enabled = False
             mnuFact.Enabled = False
             mnuInformes.Enabled = False
+            mnuDocumentos.Enabled = False
             mnuHerramientas.Enabled = True
         Else
             'Creamos el objeto que nos permitirá leer secuencialmente el archivo
-            Dim strmbr As FileStream = New FileStream(strArchivoConfig, FileMode.Open)
+            Dim strmbr As FileStream = New FileStream(strArchivoConfig, FileMode.Open, FileAccess.Read)
             ' ReadString expects a length-prefixed string, so Config.dat must be written with
             ' BinaryWriter.Write(String); a plain text file will not read back as the path.
             Dim binReader As New BinaryReader(strmbr)

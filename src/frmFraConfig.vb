@@ -12,7 +12,7 @@ Public Class frmFraConfig
         Else
             ' The config file holds one length-prefixed string, written by BinaryWriter.Write in
             ' btnAceptar_Click, so both sides must keep that format.
-            Dim f As New FileStream(strArchivoConfig, FileMode.Open)
+            Dim f As New FileStream(strArchivoConfig, FileMode.Open, FileAccess.Read)
             Dim r As New BinaryReader(f)
 
             ' An empty or unreadable config file is ignored here; the FileExists check below then
@@ -86,14 +86,12 @@ Public Class frmFraConfig
         Try
             ' FileMode.Create truncates the file, and an empty strArchivo is saved too, so
             ' accepting with no file chosen clears the stored choice.
-            Dim f As New FileStream(strArchivoConfig, FileMode.Create)
-            Dim w As New BinaryWriter(f)
+            Using f As New FileStream(strArchivoConfig, FileMode.Create), w As New BinaryWriter(f)
 
-            'Guardar el Nombre del Archivo mdb
-            w.Write(strArchivo)
+                'Guardar el Nombre del Archivo mdb
+                w.Write(strArchivo)
 
-            w.Close()
-            f.Close()
+            End Using
         Catch ex As Exception
             MsgBox("Se ha producido un Error al Guardar el Archivo")
         End Try

@@ -581,8 +581,8 @@ Public Class frmFraListados
 
     ''' <summary>
     ''' Items are dispatched by their Text, so renaming an item's Text in the designer disconnects
-    ''' it. Moves go to column index 1 of the target row. At the first or last row the matching move
-    ''' does nothing.
+    ''' it. Moves keep the current cell's column, which is a shown one, in the target row. At the
+    ''' first or last row the matching move does nothing.
     ''' </summary>
     Private Sub ToolStrip1_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ToolStrip1.ItemClicked
 
@@ -593,7 +593,7 @@ Public Class frmFraListados
                 If Not IsNothing(dgvListados.CurrentCell) Then
                     myCell = dgvListados.CurrentCell.RowIndex
                     If myCell > 0 Then
-                        dgvListados.CurrentCell = dgvListados.Item(1, 0)
+                        dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, 0)
                     End If
                 End If
             Case "Anterior"
@@ -601,7 +601,7 @@ Public Class frmFraListados
                     myCell = dgvListados.CurrentCell.RowIndex
                     If myCell > 0 Then
                         myCell = myCell - 1
-                        dgvListados.CurrentCell = dgvListados.Item(1, myCell)
+                        dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, myCell)
                     End If
                 End If
             Case "Siguiente"
@@ -609,14 +609,14 @@ Public Class frmFraListados
                     myCell = dgvListados.CurrentCell.RowIndex
                     If myCell < dgvListados.RowCount - 1 Then
                         myCell = myCell + 1
-                        dgvListados.CurrentCell = dgvListados.Item(1, myCell)
+                        dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, myCell)
                     End If
                 End If
             Case "Ultimo"
                 If Not IsNothing(dgvListados.CurrentCell) Then
                     myCell = dgvListados.CurrentCell.RowIndex
                     If myCell < dgvListados.RowCount - 1 Then
-                        dgvListados.CurrentCell = dgvListados.Item(1, dgvListados.RowCount - 1)
+                        dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, dgvListados.RowCount - 1)
                     End If
                 End If
             Case "Aceptar"
@@ -744,8 +744,8 @@ Public Class frmFraListados
         End If
 
         If e.KeyChar = System.Convert.ToChar(13) Then
-            ' Any error, such as an invalid filter expression, lands in the empty Catch. The
-            ' previous filter stays and the panel stays open.
+            ' Any error, such as an invalid filter expression, is shown in a message box. The
+            ' previous filter stays.
             Try
                 Dim stOrden As String = dgvListados.Columns(mColumFiltro).Name
                 ' Whether LIKE or a comparison is used depends on the DataTable column type, which
@@ -780,6 +780,7 @@ Public Class frmFraListados
                 pnlFind.Hide()
                 dgvListados.Focus()
             Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
         End If
 

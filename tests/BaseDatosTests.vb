@@ -36,4 +36,31 @@ Public Class BaseDatosTests
         Assert.True(Global.WindowsApplication1.My.MyProject.Forms.MDIFra.mnuFichas.Enabled)
     End Sub
 
+    <Fact>
+    Public Sub UnConfigDatQueOtroSoloDejaLeerSeLeeAlArrancarYAlConfigurar()
+        Dim archivo As String = BaseDePrueba.Nueva()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "config" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        modSyroRex.strArchivoConfig = Path.Combine(dir, "Config.dat")
+        Using w As New BinaryWriter(File.Create(modSyroRex.strArchivoConfig))
+            w.Write(archivo)
+        End Using
+        Directory.SetCurrentDirectory(dir)
+        Using lector As New FileStream(modSyroRex.strArchivoConfig, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Dim f As New frmFraConfig()
+            f.Show()
+            Assert.Equal(archivo, f.lblArchivo.Text)
+            f.Close()
+            modSyroRex.strArchivo = ""
+            Dim t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub() If Global.WindowsApplication1.My.MyProject.Forms.frmFraAcercade.Visible Then Global.WindowsApplication1.My.MyProject.Forms.frmFraAcercade.Close()
+            t.Start()
+            Dim m As New MDIFra()
+            m.Show()
+            t.Stop()
+            Assert.Equal(archivo, modSyroRex.strArchivo)
+            m.Close()
+        End Using
+    End Sub
+
 End Class

@@ -190,8 +190,12 @@ Public Class FichasTests
         Assert.True(modSyroRex.SelectItem)
         Assert.Equal("CLI000002 Dos C/ 2 2", modSyroRex.regCli.Codigo & " " & modSyroRex.regCli.Nombre & " " & modSyroRex.regCli.Direccion & " " & modSyroRex.regCli.RIva_Id)
 
+        BaseDePrueba.Sql("INSERT INTO Productos (Codigo, Nombre, Unidades, Precio, Dto, Fam_Id) VALUES ('ZZZ000001', 'TORNILLO', 1, 2, 0, 1)")
         Dim p As New frmFraListados() With {.Listado = "Productos"}
         p.Show()
+        Pulsar(p.mnuFichaSiguiente)                 ' la columna 1, Nemo, está oculta
+        Assert.Equal("ProdNombre 1", p.dgvListados.CurrentCell.OwningColumn.Name & " " & p.dgvListados.CurrentCell.RowIndex)
+        Pulsar(p.mnuFichaAnterior)
         Tecla(p, Keys.Enter)
         Assert.Equal("TXT000000 TE TEXT", modSyroRex.regProd.Codigo & " " & modSyroRex.regProd.FNemo & " " & modSyroRex.regProd.FNombre)
         Assert.True(p.IsDisposed)
