@@ -46,6 +46,7 @@ Public Class BaseDatosTests
             w.Write(archivo)
         End Using
         Directory.SetCurrentDirectory(dir)
+        ' Otro lo tiene abierto y solo deja leerlo, como a un Config.dat de solo lectura.
         Using lector As New FileStream(modSyroRex.strArchivoConfig, FileMode.Open, FileAccess.Read, FileShare.Read)
             Dim f As New frmFraConfig()
             f.Show()
