@@ -380,7 +380,7 @@ Partial Public Class frmFraEmiAlb
             daAlbaranes.Fill(dsBase, "Albaranes")
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         Finally
             ' Clean up.
             If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()

@@ -431,7 +431,7 @@ Public Class frmFraEmiFras
             daFacturas.Fill(dsBase, "Facturas")
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
 
         ' Runs after the Try, so the connection opened for the total is closed even when a query

@@ -289,7 +289,7 @@ Public Class frmFraInformes
             End With
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
         ' This runs whether or not the Try failed, so the connection is not left open after an

@@ -511,6 +511,7 @@ Public Class frmFraRecibos
             daRecibos.Fill(dsBase, "Recibos")
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
         If ConexionConBD.State = ConnectionState.Open Then
@@ -664,6 +665,7 @@ Public Class frmFraRecibos
         frmFraFichaClientes.ShowDialog()
 
         If SelectItem Then
+            SelectItem = False
             mregCli = regCli
             txtCliente.Text = mregCli.Nombre
         End If

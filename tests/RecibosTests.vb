@@ -87,6 +87,26 @@ Public Class RecibosTests
         Evento(dgv, "OnKeyUp", New KeyEventArgs(Keys.Space))
     End Sub
 
+    ''' <summary>Hace accion y dice si mostró un MsgBox, que cierra como Aceptar.</summary>
+    Private Shared Function Avisa(ByVal accion As Action) As Boolean
+        Dim visto As Boolean = False
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms
+                    If f.GetType().Name.Contains("MessageBox") AndAlso f.Visible Then
+                        visto = True
+                        f.DialogResult = DialogResult.OK
+                        Exit For
+                    End If
+                Next
+            End Sub
+        t.Start()
+        accion()
+        t.Stop()
+        Return visto
+    End Function
+
     Private Shared Function Columna(ByVal dgv As DataGridView, ByVal nombre As String) As String
         Return String.Join(",", dgv.Rows.Cast(Of DataGridViewRow)().Select(Function(r) Convert.ToString(r.Cells(nombre).Value)))
     End Function
@@ -240,6 +260,11 @@ Public Class RecibosTests
         Assert.Equal("1,2,4", Columna(f.dgvInformes, "Numero"))
         f.chkProductos.Checked = False
 
+        ' Un número que no cabe en un Long hace fallar el filtro, y se avisa.
+        f.txtNumFraFin.Text = "99999999999999999999"
+        f.chkNumFacturas.Checked = True
+        Assert.True(Avisa(Sub() f.btnMostrar.PerformClick()))
+
         f.txtNumFraIni.Text = "2"
         f.txtNumFraFin.Text = "4"
         f.chkNumFacturas.Checked = True
@@ -267,6 +292,11 @@ Public Class RecibosTests
         f.btnMostrar.PerformClick()
         Assert.Equal("2,4,6", Columna(f.dgvFacturas, "Numero"))
         f.chkCliente.Checked = False
+
+        ' Entre fechas sin fechas escritas: la consulta falla, y se avisa.
+        f.chkFechasFacturas.Checked = True
+        Assert.True(Avisa(Sub() f.btnMostrar.PerformClick()))
+        f.chkFechasFacturas.Checked = False
 
         f.txtNumFraIni.Text = "3"
         f.txtNumFraFin.Text = "6"
@@ -299,6 +329,9 @@ Public Class RecibosTests
         f.btnMostrar.PerformClick()
         Assert.Equal("1,2,3,4,5", Columna(f.dgvFacturas, "Numero"))
         Assert.Equal("72,60", f.lblImporte.Text)
+        ' Sin fechas escritas, Mostrar avisa del fallo.
+        f.chkFechasFacturas.Checked = True
+        Assert.True(Avisa(Sub() f.btnMostrar.PerformClick()))
 
         Elegir(1, Sub() f.btnListClientes.PerformClick())
         f.chkCliente.Checked = True
