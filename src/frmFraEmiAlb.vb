@@ -160,8 +160,8 @@ Partial Public Class frmFraEmiAlb
         End If
     End Sub
     Private Sub txtNumFraIni_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles txtNumFraIni.KeyPress
-        ' Only digits get through, so Val in btnMostrar_Click receives a plain number.
-        Dim ValidKeys As String = "1234567890" ' Teclas validas 
+        ' Only digits and Backspace get through, so Val in btnMostrar_Click receives a plain number.
+        Dim ValidKeys As String = "1234567890" & vbBack ' Teclas validas 
         If ValidKeys.IndexOf(e.KeyChar) = -1 Then e.Handled = True
     End Sub
     Private Sub txtNumFraFin_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtNumFraFin.KeyDown
@@ -177,7 +177,7 @@ Partial Public Class frmFraEmiAlb
         End If
     End Sub
     Private Sub txtNumFraFin_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles txtNumFraFin.KeyPress
-        Dim ValidKeys As String = "1234567890" ' Teclas validas 
+        Dim ValidKeys As String = "1234567890" & vbBack ' Teclas validas 
         If ValidKeys.IndexOf(e.KeyChar) = -1 Then e.Handled = True
     End Sub
     Private Sub txtFechaIni_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtFechaIni.KeyDown

@@ -186,12 +186,12 @@ Public Class frmFraEmiFras
     End Sub
 
     ''' <summary>
-    ''' Only digits pass, so Val below reads a whole number.
+    ''' Only digits and Backspace pass, so Val below reads a whole number.
     ''' </summary>
     Private Sub txtNumFraIni_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNumFraIni.KeyPress
         Dim strPermitido As String
 
-        strPermitido = "1234567890"
+        strPermitido = "1234567890" & vbBack
 
         If strPermitido.IndexOf(e.KeyChar) = -1 Then
             e.Handled = True
@@ -216,7 +216,7 @@ Public Class frmFraEmiFras
     Private Sub txtNumFraFin_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNumFraFin.KeyPress
         Dim strPermitido As String
 
-        strPermitido = "1234567890"
+        strPermitido = "1234567890" & vbBack
 
         If strPermitido.IndexOf(e.KeyChar) = -1 Then
             e.Handled = True

@@ -321,12 +321,12 @@ Public Class frmFraInformes
     End Sub
 
     ''' <summary>
-    ''' Only digit characters are accepted from the keyboard. Other characters are swallowed.
+    ''' Only digits and Backspace are accepted from the keyboard. Other characters are swallowed.
     ''' </summary>
     Private Sub txtNumFraIni_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNumFraIni.KeyPress
 
         Dim Numeros As String
-        Numeros = "1234567890"
+        Numeros = "1234567890" & vbBack
         If Numeros.IndexOf(e.KeyChar) = -1 Then
             e.Handled = True
         End If
@@ -353,7 +353,7 @@ Public Class frmFraInformes
     Private Sub txtNumFraFin_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNumFraFin.KeyPress
 
         Dim Numeros As String
-        Numeros = "1234567890"
+        Numeros = "1234567890" & vbBack
         If Numeros.IndexOf(e.KeyChar) = -1 Then
             e.Handled = True
         End If
