@@ -15,11 +15,15 @@ Public Class frmFraFichaClientes
     Private Sub frmFraFichaClientes_FormClosing(ByVal sender As Object, _
                                ByVal e As System.Windows.Forms.FormClosingEventArgs) _
                                Handles Me.FormClosing
-        ' Closing offers to save pending edits. If GuardarDatos rejects the data, the form still
-        ' closes.
+        ' Closing offers to save pending edits. If GuardarDatos rejects the data, the form stays
+        ' open with them.
         If mFichaChange Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 GuardarDatos()
+                If mFichaChange Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
             End If
         End If
         Me.Dispose()
@@ -226,6 +230,8 @@ Public Class frmFraFichaClientes
                         And (e.ClickedItem.Text <> "Guardar") Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 GuardarDatos()
+                ' Si no se han podido guardar seguimos en la ficha con los cambios
+                If mFichaChange Then Exit Sub
             End If
             mFichaChange = False
             mFichaNew = False
@@ -330,6 +336,9 @@ Public Class frmFraFichaClientes
             End If
             mFichaChange = False
             mFichaNew = False
+            ' The card is read again on the next visit, so what was left in it unsaved is not
+            ' taken for the row's data.
+            mAntReg = -1
             dgvList.Focus()
         End If
 
@@ -682,8 +691,8 @@ Public Class frmFraFichaClientes
                 nRow.EndEdit()
                 nRow = Nothing
 
-                ' Ponemos indicador en ultima fila.
-                dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
+                ' Ponemos indicador en ultima fila, si el filtro deja alguna.
+                If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
 
             Else
                 fila = dgvList.CurrentCell.RowIndex
@@ -719,7 +728,7 @@ Public Class frmFraFichaClientes
             ' added the database's row beside it, and the grid kept blank rows.
             dsBase.Tables("Clientes").Clear()
             daFicha.Fill(dsBase, "Clientes")
-            dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
+            If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
 
             ' Grabamos datos para dejar indicador de no cambios en ficha
             mFichaChange = False
@@ -826,7 +835,9 @@ Public Class frmFraFichaClientes
             mFichaChange = False
             mFichaNew = False
 
-            dgvList.Rows(dgvList.CurrentCell.RowIndex).Selected = True
+            If dgvList.RowCount > 0 Then
+                dgvList.Rows(dgvList.CurrentCell.RowIndex).Selected = True
+            End If
 
             MostrarDatos()
 
@@ -947,13 +958,14 @@ Public Class frmFraFichaClientes
                 End If
 
                 ' Empty search text clears the filter. An expression the DataView rejects throws,
-                ' the empty Catch ignores it, and the panel stays open with the old filter.
+                ' its message is shown, and the old filter stays.
                 dsBase.Tables(0).DefaultView.RowFilter = strFiltro
                 e.Handled = True
                 pnlFind.Hide()
                 dgvList.Focus()
 
             Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
         End If
 

@@ -9,10 +9,14 @@ Public Class frmFraFichaEmpresa
 
     Private Sub frmFraFichaEmpresa_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If mFichaChange Then
-            ' If GuardarDatos rejects the data for a missing NIF or name, closing still goes
-            ' ahead.
+            ' If GuardarDatos rejects the data for a missing NIF or name, or cannot write it, the
+            ' form stays open with the edits.
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = vbYes Then
                 GuardarDatos()
+                If mFichaChange Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
             End If
         End If
         Me.Dispose()
@@ -130,8 +134,10 @@ Public Class frmFraFichaEmpresa
         If mFichaChange And e.ClickedItem.Text <> "Eliminar" And e.ClickedItem.Text <> "Guardar" Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = vbYes Then
                 GuardarDatos()
+                ' A save that fails keeps the record and its edits on screen.
+                If mFichaChange Then Exit Sub
             End If
-            ' The flags are cleared whatever the answer, so declining discards the pending edits.
+            ' Otherwise the flags are cleared, so declining discards the pending edits.
             mFichaChange = False
             mFichaNew = False
         End If
@@ -258,11 +264,11 @@ Public Class frmFraFichaEmpresa
                 mFichaNew = False
             Catch ex As Exception
                 MsgBox(ex.Message)
+                Exit Sub
             End Try
 
        
-        ' This runs even after a failed Update, showing the edited in-memory row and clearing the
-        ' change flags.
+        ' Only a successful save gets here; a failed one keeps the edits and the change flags.
         MostrarDatos()
 
     End Sub

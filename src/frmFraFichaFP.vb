@@ -32,9 +32,15 @@ Public Class frmFraFichaFP
     '-------------------------------------------------------------------------------------------------------------------
     Private Sub frmFraFichaFP_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If mFichaChange = True Then
-            ' If validation in GuardarDatos fails, its message shows and the form still closes
-            ' without saving.
-            If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then GuardarDatos()
+            ' If validation in GuardarDatos fails, its message shows and the form stays open with
+            ' the edits.
+            If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                GuardarDatos()
+                If mFichaChange Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
+            End If
         End If
         Me.Dispose()
     End Sub
@@ -148,7 +154,11 @@ Public Class frmFraFichaFP
 
         'Si hay Cambios pregunte si se quieren Guardar
         If mFichaChange And Not e.ClickedItem.Text = "Eliminar" And Not e.ClickedItem.Text = "Guardar" Then
-            If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then GuardarDatos()
+            If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                GuardarDatos()
+                'Si no se han podido Guardar seguir en la Ficha con los Cambios
+                If mFichaChange Then Exit Sub
+            End If
             mFichaChange = False
             mFichaNew = False
         End If
@@ -247,6 +257,9 @@ Public Class frmFraFichaFP
             End If
             mFichaChange = False
             mFichaNew = False
+            ' The card is read again on the next visit, so what was left in it unsaved is not
+            ' taken for the row's data.
+            mAntReg = -1
             dgvList.Focus()
         End If
     End Sub
@@ -448,8 +461,8 @@ Public Class frmFraFichaFP
                 xFila.EndEdit()
                 xFila = Nothing
 
-                'Situarse en la Ultima Fila del Grid
-                dgvList.CurrentCell = dgvList.Item(1, dgvList.RowCount - 1)
+                'Situarse en la Ultima Fila del Grid, si el filtro deja alguna
+                If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList.Item(1, dgvList.RowCount - 1)
             Else
                 'Actualizar el registro en Edicion 
                 fila = dgvList.CurrentCell.RowIndex
@@ -474,7 +487,7 @@ Public Class frmFraFichaFP
             dsBase.Tables("FP").Clear()
             ' Refresca y visualiza los datos
             daFicha.Fill(dsBase, "FP")
-            dgvList.CurrentCell = dgvList.Item(1, If(mFichaNew, dgvList.RowCount - 1, fila))
+            If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList.Item(1, If(mFichaNew, dgvList.RowCount - 1, fila))
             mFichaChange = False
             mFichaNew = False
         Catch ex As Exception
@@ -718,7 +731,7 @@ Public Class frmFraFichaFP
                 dgvList.Focus()
 
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
 
         End If

@@ -18,6 +18,11 @@ Public Class frmFraFichaFam
         If mFichaChange Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 Call GuardarDatos()
+                ' A save that fails keeps the form open with the edits.
+                If mFichaChange Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
             End If
         End If
 
@@ -109,9 +114,11 @@ Public Class frmFraFichaFam
         If mFichaChange And e.ClickedItem.Text <> "Eliminar" And e.ClickedItem.Text <> "Guardar" Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 Call GuardarDatos()
+                ' A save that fails keeps the record and its edits on screen.
+                If mFichaChange Then Exit Sub
             End If
-            ' The flags are cleared whether or not the user saved, so declined edits are dropped
-            ' and not asked about again.
+            ' Otherwise the flags are cleared, so declined edits are dropped and not asked about
+            ' again.
             mFichaChange = False
             mFichaNew = False
         End If
@@ -193,6 +200,9 @@ Public Class frmFraFichaFam
             End If
             mFichaChange = False
             mFichaNew = False
+            ' The card is read again on the next visit, so what was left in it unsaved is not
+            ' taken for the row's data.
+            mAntReg = -1
             dgvList.Focus()
         End If
     End Sub
@@ -315,7 +325,7 @@ Public Class frmFraFichaFam
                 campos("Nemo") = Microsoft.VisualBasic.Left(regFam.Nombre, 2)
                 campos.EndEdit()
                 campos = Nothing
-                dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
+                If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
             Else
                 Dim campos As DataRowView
                 fila = dgvList.CurrentCell.RowIndex
@@ -334,7 +344,7 @@ Public Class frmFraFichaFam
             ' added the database's row beside it, and the grid kept blank rows.
             dsBase.Tables("Familias").Clear()
             daFicha.Fill(dsBase, "Familias")
-            dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
+            If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
 
             mFichaChange = False
             mFichaNew = False
@@ -467,12 +477,12 @@ Public Class frmFraFichaFam
                 End If
                 dsBase.Tables(0).DefaultView.RowFilter = cad
                 ' If the expression is invalid, the exception skips these lines, so the old filter
-                ' stays and the panel stays open.
+                ' stays, and its message is shown.
                 e.Handled = True
                 pnlFind.Hide()
                 dgvList.Focus()
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End If
     End Sub

@@ -15,6 +15,11 @@ Public Class frmFraFichaIVA
         If mFichaChange Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 GuardarDatos()
+                ' A save that fails keeps the form open with the edits.
+                If mFichaChange Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
             End If
         End If
         Me.Dispose()
@@ -106,6 +111,8 @@ Public Class frmFraFichaIVA
         If mFichaChange And e.ClickedItem.Text <> "Eliminar" And e.ClickedItem.Text <> "Guardar" Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 GuardarDatos()
+                ' A save that fails keeps the record and its edits on screen.
+                If mFichaChange Then Exit Sub
             End If
             mFichaChange = False
             mFichaNew = False
@@ -185,6 +192,9 @@ Public Class frmFraFichaIVA
             End If
             mFichaChange = False
             mFichaNew = False
+            ' The card is read again on the next visit, so what was left in it unsaved is not
+            ' taken for the row's data.
+            mAntReg = -1
             dgvList.Focus()
         End If
     End Sub
@@ -257,8 +267,8 @@ Public Class frmFraFichaIVA
                 ' Grid sorting on a DataView source sets the view's Sort, so the view row index
                 ' stays equal to the grid row index used here.
                 drv = dsBase.Tables("Iva").DefaultView(dgvList.CurrentCell.RowIndex)
-                ' The same record is never reloaded, so unsaved text in the boxes survives a
-                ' return to this tab; mAntReg starts at -1 so the first visit always loads.
+                ' The record on screen is not reloaded; mAntReg is -1 at first and after a return
+                ' to the list, so a visit from the list always loads.
                 If mAntReg = drv.Item("Iva_Id") Then
                     Return
                 End If
@@ -319,7 +329,7 @@ Public Class frmFraFichaIVA
                 drv.Item("Rec") = regIva.Rec
                 drv.EndEdit()
                 drv = Nothing
-                dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
+                If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
             Else
                 fila = dgvList.CurrentCell.RowIndex
                 drv = dsBase.Tables("Iva").DefaultView(dgvList.CurrentCell.RowIndex)
@@ -337,7 +347,7 @@ Public Class frmFraFichaIVA
             dsBase.Tables("Iva").Clear()
             ' This Fill re-reads the table from the database after the write.
             daFicha.Fill(dsBase, "Iva")
-            dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
+            If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList(1, If(mFichaNew, dgvList.RowCount - 1, fila))
             mFichaChange = False
             mFichaNew = False
 
@@ -507,13 +517,14 @@ Public Class frmFraFichaIVA
                     End If
                 End If
                 ' Tables(0).DefaultView is the grid's data source, so the filter shows
-                ' immediately; an invalid expression throws, and the exception is swallowed,
-                ' leaving the panel open and the previous filter in place.
+                ' immediately; an invalid expression throws, its message is shown, and the
+                ' previous filter stays in place.
                 dsBase.Tables(0).DefaultView.RowFilter = mFiltro
                 e.Handled = True
                 pnlFind.Hide()
                 dgvList.Focus()
             Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
         End If
     End Sub

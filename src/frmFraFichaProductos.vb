@@ -26,6 +26,11 @@ Public Class frmFraFichaProductos
         If mFichaChange Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo, "") = vbYes Then
                 GuardarDatos()
+                ' A save that fails keeps the form open with the edits.
+                If mFichaChange Then
+                    e.Cancel = True
+                    Exit Sub
+                End If
             End If
         End If
         Me.Dispose()
@@ -133,12 +138,13 @@ Public Class frmFraFichaProductos
 
     Private Sub ToolStrip1_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ToolStrip1.ItemClicked
         Dim vFila As Integer
-        ' Guardar and Eliminar skip the prompt. For other buttons both flags are cleared whether
-        ' the answer is Yes or No, or the save stops on validation, so pending edits are dropped
-        ' either way.
+        ' Guardar and Eliminar skip the prompt. For other buttons a No clears both flags and drops
+        ' the pending edits; a Yes whose save fails stays on the record.
         If mFichaChange And (e.ClickedItem.Text <> "Eliminar") And (e.ClickedItem.Text <> "Guardar") Then
             If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo, "") = vbYes Then
                 GuardarDatos()
+                ' A save that fails keeps the record and its edits on screen.
+                If mFichaChange Then Exit Sub
             End If
             mFichaChange = False
             mFichaNew = False
@@ -232,6 +238,9 @@ Public Class frmFraFichaProductos
             End If
             mFichaChange = False
             mFichaNew = False
+            ' The card is read again on the next visit, so what was left in it unsaved is not
+            ' taken for the row's data.
+            mAntReg = -1
             dgvList.Focus()
         End If
     End Sub
@@ -411,7 +420,7 @@ Public Class frmFraFichaProductos
                 ' The row goes into Productos, not the grid's CoProductos. It appears in the grid
                 ' only after the refill below.
                 dsBase.Tables("Productos").Rows.Add(drProd)
-                dgvList.CurrentCell = dgvList.Item(1, dgvList.RowCount - 1)
+                If dgvList.RowCount > 0 Then dgvList.CurrentCell = dgvList.Item(1, dgvList.RowCount - 1)
                 drProd = Nothing
             Else
                 ' ElementAt(0) throws if no row has this Prod_Id, and the Catch below reports it.
@@ -677,7 +686,7 @@ Public Class frmFraFichaProductos
                 pnlFind.Hide()
                 dgvList.Focus()
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End If
     End Sub

@@ -33,6 +33,25 @@ Public Class FichasTests
         boton.PerformClick()
     End Sub
 
+    ''' <summary>Contesta, una tras otra, las cajas de mensaje que se abran.</summary>
+    Private Shared Function Contestar(ByVal ParamArray respuestas() As DialogResult) As Timer
+        Dim cola As New Queue(Of DialogResult)(respuestas)
+        Dim contestada As Form = Nothing
+        Dim reloj As New Timer() With {.Interval = 50}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.GetType().Name.Contains("MessageBox") AndAlso f.Visible AndAlso f IsNot contestada Then
+                                           contestada = f
+                                           f.DialogResult = cola.Dequeue()
+                                           If cola.Count = 0 Then reloj.Stop()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Return reloj
+    End Function
+
     <Fact>
     Public Sub EmpresaGuardaLaFichaYElTituloLaSigue()
         BaseDePrueba.Nueva()
@@ -46,6 +65,25 @@ Public Class FichasTests
         Assert.Equal("Talleres Prueba", BaseDePrueba.Sql("SELECT Nombre FROM Empresa"))
         modSyroRex.AbrirBaseDatos()
         Assert.EndsWith("Talleres Prueba", Global.WindowsApplication1.My.MyProject.Forms.MDIFra.Text)
+    End Sub
+
+    <Fact>
+    Public Sub EmpresaQueNoSePuedeGuardarNoSaleNiSeCierra()
+        BaseDePrueba.Nueva()
+        Dim f As New frmFraFichaEmpresa()
+        f.Show()
+        f.txtNombre.Text = ""
+        Tecla(f.txtNombre, Keys.Back, ChrW(8))
+        Contestar(DialogResult.Yes, DialogResult.OK)   ' guardar: sí; falta el nombre
+        Pulsar(f.mnuFichaSalir)
+        Assert.False(f.IsDisposed)
+        Contestar(DialogResult.Yes, DialogResult.OK)
+        f.Close()
+        Assert.False(f.IsDisposed)
+        Assert.Equal("", f.txtNombre.Text)
+        Contestar(DialogResult.No)
+        f.Close()
+        Assert.Equal("Empresa Ejemplo", BaseDePrueba.Sql("SELECT Nombre FROM Empresa"))
     End Sub
 
     <Fact>
@@ -74,6 +112,10 @@ Public Class FichasTests
         Tecla(f.txtDireccion, Keys.C, "C"c)
         Pulsar(f.mnuFichaGuardar)
         Assert.Equal("CLI000002", BaseDePrueba.Sql("SELECT group_concat(Codigo) FROM Clientes WHERE Direccion = 'C/ Vino 2'"))
+        Pulsar(f.mnuFichaNuevo)                        ' y vuelta al listado sin guardar
+        f.TabControl1.SelectedIndex = 0
+        f.TabControl1.SelectedIndex = 1
+        Assert.Equal("C/ Vino 2", f.txtDireccion.Text)
 
         f.TabControl1.SelectedIndex = 0
         Pulsar(f.mnuFichaUltimo)
@@ -109,6 +151,26 @@ Public Class FichasTests
         Elegir(f.btnListIva, 0)
         Pulsar(f.mnuFichaGuardar)
         Assert.Equal("1|1", BaseDePrueba.Sql("SELECT Fam_Id || '|' || Iva_Id FROM Productos WHERE Codigo = 'BEB000001'"))
+        Pulsar(f.mnuFichaNuevo)                        ' y vuelta al listado sin guardar
+        f.TabControl1.SelectedIndex = 0
+        f.TabControl1.SelectedIndex = 1
+        Assert.Equal("BEB000001", f.txtCodigo.Text)
+
+        f.TabControl1.SelectedIndex = 0                ' listado filtrado sin filas
+        Tecla(f.dgvList, Keys.Space)
+        f.txtFind.Text = "zz"
+        Tecla(f.txtFind, Keys.Enter, ChrW(13))
+        Assert.Equal(0, f.dgvList.RowCount)
+        Pulsar(f.mnuFichaNuevo)
+        f.txtCodigo.Text = "beb.2"
+        Tecla(f.txtCodigo, Keys.Enter, ChrW(13))
+        f.txtNombre.Text = "Vino"
+        Elegir(f.btnListFamilias, 1)
+        Elegir(f.btnListIva, 1)
+        Dim aviso As Timer = Contestar(DialogResult.OK)
+        Pulsar(f.mnuFichaGuardar)
+        aviso.Stop()
+        Assert.Equal(1L, BaseDePrueba.Sql("SELECT count(*) FROM Productos WHERE Codigo = 'BEB000002'"))
     End Sub
 
     <Fact>
@@ -131,6 +193,10 @@ Public Class FichasTests
         Pulsar(f.mnuFichaGuardar)
         Assert.Equal("Contado 1 0 0 D,Giro 30-60 3 30 30 D", BaseDePrueba.Sql("SELECT group_concat(Nombre || ' ' || Plazos || ' ' || PDias || ' ' || MDias || ' ' || DM) FROM FP"))
         Assert.Equal(2, f.dgvList.RowCount)
+        Pulsar(f.mnuFichaNuevo)                        ' y vuelta al listado sin guardar
+        f.TabControl1.SelectedIndex = 0
+        f.TabControl1.SelectedIndex = 1
+        Assert.Equal("Giro 30-60 3", f.txtNombre.Text & " " & f.txtPlazos.Text)
     End Sub
 
     <Fact>
@@ -149,6 +215,10 @@ Public Class FichasTests
         Pulsar(f.mnuFichaGuardar)
         Assert.Equal("Exento 0.0 0.0,General 21.0 0.2", BaseDePrueba.Sql("SELECT group_concat(Nombre || ' ' || Iva || ' ' || Rec) FROM Iva"))
         Assert.Equal(2, f.dgvList.RowCount)
+        Pulsar(f.mnuFichaNuevo)                        ' y vuelta al listado sin guardar
+        f.TabControl1.SelectedIndex = 0
+        f.TabControl1.SelectedIndex = 1
+        Assert.Equal("General", f.txtNombre.Text)
     End Sub
 
     <Fact>
