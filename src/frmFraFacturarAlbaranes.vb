@@ -353,8 +353,8 @@ Public Class frmFraFacturarAlbaranes
                         Pendiente = True
                         anClId = anClIdPri
                         anFPId = anFPId_Primer
-                        ' With no starting number (NumFra = 0), notes are still invoiced, but the
-                        ' invoice grid stays empty because there is no number to look up.
+                        ' FacturarAlbaran hands back in NumFra the invoice the note went on. It is
+                        ' 0 only when a note with no starting number was not invoiced.
                         If NumFra > 0 Then
                             Try
                                 ' The Facturas table does not exist until the first Fill below, so
@@ -400,17 +400,18 @@ Public Class frmFraFacturarAlbaranes
                             End If
                         End If
                         ' Without grouping, each note gets its own number. From 100, three notes
-                        ' get 100, 101 and 102, all in the first pass.
-                        If Me.chkAgruparClientes.Checked = False Then NumFra += 1
+                        ' get 100, 101 and 102, all in the first pass. With no starting number
+                        ' NumFra goes back to 0, so each takes the next automatic number.
+                        If Me.chkAgruparClientes.Checked = False Then NumFra = If(Me.chkNumFactura.Checked, NumFra + 1, 0)
 
                     End If
                 End If
             Next
 
             ' Each pass uses one invoice number. With grouping and a start of 100 for customers A
-            ' then B, A's notes go on 100 and B's on 101. A third pass finds nothing selected and
-            ' ends the loop.
-            NumFra += 1 'Sacar el siguiente Numero de Factura
+            ' then B, A's notes go on 100 and B's on 101; with no start, each pass is numbered
+            ' automatically. A third pass finds nothing selected and ends the loop.
+            NumFra = If(Me.chkNumFactura.Checked, NumFra + 1, 0) 'Sacar el siguiente Numero de Factura
 
         Loop While Pendiente
 
@@ -506,7 +507,7 @@ Public Class frmFraFacturarAlbaranes
             daAlbaranes.Fill(dsBase, "Albaranes")
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
 

@@ -1011,8 +1011,8 @@ Module modSyroRex
                     GoTo exising3
                 End If
                 ' A later note date moves the invoice date forward only while it stays before the
-                ' next-numbered invoice. Otherwise the routine stops. With no later invoice the
-                ' note date is taken.
+                ' next-numbered invoice, and is saved to the header. Otherwise the routine stops.
+                ' With no later invoice the note date is taken.
                 If regAlb.fecha > regFra.fecha Then
                     strDato = "SELECT TOP 1 Fecha FROM Facturas" _
                               & " WHERE Numero > " & numfra _
@@ -1035,6 +1035,8 @@ Module modSyroRex
                         End If
                     End If
                     DAd.Dispose()
+                    DS.Tables("Facturas").Rows(0)("Fecha") = regFra.fecha
+                    DA.Update(DS, "Facturas")
                 End If
                 Try
                     ' se limpia el DataSet, se destruye el Adaptador
@@ -1108,7 +1110,7 @@ Module modSyroRex
                             strDato = strDato & "La fecha es posterior a la fecha de la siguiente factura." & vbCr
                             MsgBox(strDato, MsgBoxStyle.OkOnly, "")
                             DS.Tables.Clear()
-                            Return
+                            GoTo exising3
                         End If
 
                     Catch ex As Exception
@@ -1182,7 +1184,7 @@ Module modSyroRex
                                 strDato = strDato & "La fecha es posterior a la fecha de la siguiente factura." & vbCr
                                 MsgBox(strDato, MsgBoxStyle.OkOnly, "")
                                 DS.Tables.Clear()
-                                Return
+                                GoTo exising3
                             End If
 
                         Catch ex As Exception
@@ -1331,12 +1333,12 @@ Module modSyroRex
                 DR("LineaFra") = 1
                 DR("LineaAlb") = 1
                 DR("Doc") = "F"
-                DR("Fam_Id") = 1
-                DR("Prod_Id") = 1
+                DR("Fam_Id") = regFamdef.Fam_Id
+                DR("Prod_Id") = regProddef.Prod_Id
                 DR("Concepto") = strConcep
                 DR("Alb_Id") = regAlb.Alb_Id
                 DR("Fra_Id") = regFra.Fra_Id
-                DR("Iva_Id") = 1
+                DR("Iva_Id") = regIvadef.Iva_Id
                 DS.Tables("Detalles").Rows.Add(DR)
                 DAd.Update(DS, "Detalles")
                 Try
@@ -1542,7 +1544,8 @@ Module modSyroRex
                 baseimp = ValCDbl(DR("Importe"))
                 If baseimp <> 0 Then
                     baseimp = FormatNum(baseimp, 2, True)
-
+                    ' A line whose Iva_Id is 0 or not in LIva has no VAT.
+                    cuotaiva = 0
                     iniIVA = DR("Iva_Id")
                     If iniIVA > 0 Then
                         For Cont = 0 To UBound(LIva)
@@ -1728,10 +1731,11 @@ Module modSyroRex
                 Catch ex As Exception
                 End Try
             End If
-' Every GoTo lands here. Any exception also ends the routine silently, and the connection is then
+' Every GoTo lands here. Any exception is shown and ends the routine, and the connection is then
 ' closed below.
 exising3:
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
 
@@ -1872,10 +1876,12 @@ exising3:
             DAd.Fill(DS, "Albaranes")
             If DS.Tables("Albaranes").Rows.Count > 0 Then
                 linea = ValCDbl(DS.Tables("Albaranes").Rows(0)("Numero"))
-                ' The call below closes the shared connection when it finishes.
+                ' The call below closes the shared connection when it finishes, so it is opened
+                ' again for the totals below.
                 numalb = linea
                 'se actualiza la factura del mismo albaran
                 FacturarAlbaran(numalb, regAlb.FraNum, CType(0, FechaFra), Now.Date, False, False, modifVtos, False)
+                If ConexionConBD.State = ConnectionState.Closed Then ConexionConBD.Open()
                 linea = numalb
             End If
             Try
@@ -1928,6 +1934,7 @@ exising3:
                 baseimp = ValCDbl(DR("Importe"))
                 If baseimp <> 0 Then
                     baseimp = FormatNum(baseimp, 2, True)
+                    cuotaiva = 0
                     iniIVA = DR("Iva_Id")
                     If iniIVA > 0 Then
                         For Cont = 0 To UBound(LIva)
@@ -2092,6 +2099,7 @@ exising3:
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
 exising1:
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()

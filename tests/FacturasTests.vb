@@ -156,6 +156,31 @@ Public Class FacturasTests
         f.Close()
     End Sub
 
+    <Fact>
+    Public Sub FacturarAlbaranesSinNumeroNumeraCadaFacturaComoNueva()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 3, 2), 1, {1, 10})
+        Albaran(2, DateSerial(Now.Year, 3, 3), 2, {1, 20})
+        BaseDePrueba.Principal()
+        Formas.Forms.MDIFra.mnuFactFacturarAlbaranes.PerformClick()
+        Dim f As frmFraFacturarAlbaranes = Formas.Forms.frmFraFacturarAlbaranes
+        f.chkNumFactura.Checked = False
+        f.cmbTipoFecha.SelectedIndex = FechaFra.FechaIntro
+        For Each agrupar As Boolean In {True, False}     ' agrupando y sin agrupar, la fecha tecleada
+            If Not agrupar Then
+                Albaran(3, DateSerial(Now.Year, 3, 5), 1, {1, 10})
+                Albaran(4, DateSerial(Now.Year, 3, 6), 2, {1, 20})
+            End If
+            f.txtFechaFra.Text = If(agrupar, "01/03/", "04/03/") & Now.Year
+            f.chkAgruparClientes.Checked = agrupar
+            f.btnMostrar.PerformClick()
+            f.btnFacturarAlbaranes.PerformClick()
+        Next
+        Assert.Equal("1 2 3 4", CStr(BaseDePrueba.Sql("SELECT group_concat(FraNum, ' ') FROM (SELECT FraNum FROM Albaranes ORDER BY Numero)")))
+        Assert.Equal("03-01|03-01|03-04|03-04", CStr(BaseDePrueba.Sql("SELECT group_concat(substr(Fecha, 6, 5), '|') FROM (SELECT Fecha FROM Facturas ORDER BY Numero)")))
+        f.Close()
+    End Sub
+
     '---------------------------------------------------------------- reglas
 
     <Fact>
@@ -171,6 +196,10 @@ Public Class FacturasTests
         Facturar(4, 0, FechaFra.FechaUltimaFactura)                                   ' la última si es posterior
         Assert.Equal(Now.Year & "-04-10|" & Now.Year & "-04-10|" & Now.Year & "-04-25|" & Now.Year & "-04-25",
                      CStr(BaseDePrueba.Sql("SELECT group_concat(substr(Fecha, 1, 10), '|') FROM (SELECT Fecha FROM Facturas ORDER BY Numero)")))
+        ' El albarán facturado que pasa a una fecha posterior se la lleva a su factura, como a sus recibos.
+        BaseDePrueba.Sql("UPDATE Albaranes SET Fecha = '" & Now.Year & "-04-28 00:00:00' WHERE Numero = 4")
+        Facturar(4)
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Recibos INNER JOIN Facturas ON Recibos.Fra_Id = Facturas.Fra_Id WHERE Facturas.Numero = 4 AND (Recibos.Fecha <> Facturas.Fecha OR Facturas.Fecha NOT LIKE '%-04-28%')"))
     End Sub
 
     <Fact>
@@ -186,6 +215,14 @@ Public Class FacturasTests
         Facturar(1)                                     ' como al guardar el albarán facturado
         Assert.Equal(36.38, Num("SELECT Importe FROM Facturas WHERE Numero = 1"))
         Assert.Equal(36.38, Num("SELECT Importe FROM Recibos WHERE Fra_Id = 1"))
+        ' Una línea con un Iva_Id que no está en la lista no lleva Iva, ni al facturar ni al quitar.
+        Albaran(3, DateSerial(Now.Year, 5, 2), 1, {2, 10}, {9, 10})
+        Albaran(4, DateSerial(Now.Year, 5, 2), 1, {2, 100})
+        Facturar(3)
+        Assert.Equal(2.1, Num("SELECT CuotaIVA FROM Facturas WHERE Numero = 3"))
+        Facturar(4, 3)
+        modSyroRex.QuitFacturarAlbaran(4, True)
+        Assert.Equal(22.1, Num("SELECT Importe FROM Facturas WHERE Numero = 3"))
     End Sub
 
     <Fact>
