@@ -2178,6 +2178,7 @@ exising1:
             DC.ExecuteNonQuery()
             DC.Dispose()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
 exising2:
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
@@ -2279,6 +2280,7 @@ exising2:
 
             DC.Dispose()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
 exising2:
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
@@ -2390,6 +2392,7 @@ exising2:
 
             DC.Dispose()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
 exising2:
 
