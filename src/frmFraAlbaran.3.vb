@@ -14,8 +14,10 @@ Partial Public Class frmFraAlbaran
             Case "Insertar Fila"
 
                 If IsNothing(dgvDetalles.CurrentCell) Then
+                    ' With no current cell there is no column to keep, so the cursor goes to the
+                    ' new row's first column.
                     dgvDetalles.Rows.Add()
-                    dgvDetalles.CurrentCell = dgvDetalles(dgvDetalles.CurrentCell.ColumnIndex, dgvDetalles.Rows.Count - 1)
+                    dgvDetalles.CurrentCell = dgvDetalles("LineaAlb", dgvDetalles.Rows.Count - 1)
                 Else
                     Dim fila As Integer = dgvDetalles.CurrentRow.Index
                     ' The new row goes above the current one, and the cursor stays in the same

@@ -14,6 +14,7 @@ Partial Public Class frmFraAlbaran
         Dim nextFecha As Date, FecLimite As Date, cmd As OleDb.OleDbCommand
         Dim rowAlb As DataRow
         Dim i As Integer, n As Integer, vRowsCount As Integer, regDetalles As Integer
+        Dim AlbIdAnt As Long = mregAlb.Alb_Id
 
         '.. Comprobar : que exista el albaran y el cliente
         mAlbNumero = ValCDbl(txtNumFra.Text)
@@ -342,8 +343,10 @@ Partial Public Class frmFraAlbaran
 
         Catch ex As Exception
             mregAlb.numero = 0
-            ' Any failure undoes both the note and its lines.
-            aTrans.Rollback()
+            ' Any failure undoes both the note and its lines, so the note keeps the id it had
+            ' before this save. With no connection there is no transaction to undo.
+            mregAlb.Alb_Id = AlbIdAnt
+            If Not IsNothing(aTrans) Then aTrans.Rollback()
             MsgBox(ex.Message)
         End Try
 ' Validation failures jump here with the transaction neither committed nor rolled back. Closing

@@ -237,8 +237,8 @@ Partial Public Class frmFraAlbaran
                     Dim dto As Double
 
                     indice = dgvDetalles.CurrentRow.Index
-                    ' Here LineaAlb takes the zero-based row index.
-                    dgvDetalles("LineaAlb", indice).Value = indice
+                    ' LineaAlb is the one-based line number, as on the other rows.
+                    dgvDetalles("LineaAlb", indice).Value = indice + 1
                     dgvDetalles("Doc", indice).Value = "T"
                     dgvDetalles("Fam_Id", indice).Value = regProd.Fam_Id
                     dgvDetalles("Fam", indice).Value = regProd.FNombre

@@ -312,8 +312,10 @@ Public Class frmFraCampañas
                 dgvDetalles.CurrentCell = Me.dgvDetalles.Item(dgvDetalles.CurrentCell.ColumnIndex, dgvDetalles.Rows.Count - 1)
             Case "Insertar Fila"
                 If IsNothing(dgvDetalles.CurrentCell) Then
+                    ' With no current cell there is no column to keep, so the cursor goes to the
+                    ' new row's first column.
                     dgvDetalles.Rows.Add()
-                    dgvDetalles.CurrentCell = Me.dgvDetalles.Item(dgvDetalles.CurrentCell.ColumnIndex, dgvDetalles.Rows.Count - 1)
+                    dgvDetalles.CurrentCell = Me.dgvDetalles.Item("LineaAlb", dgvDetalles.Rows.Count - 1)
                 Else
                     i = dgvDetalles.CurrentRow.Index
                     ' The new row is inserted above the current row, at the same index.
@@ -640,6 +642,7 @@ Public Class frmFraCampañas
                 daComandos.Update(dsBase, "CDFra")
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
         ' This is a separate Try because on the new-campaign path daComandos and cmdBuilder are
         ' never created.
@@ -798,9 +801,11 @@ Public Class frmFraCampañas
     '                                           y el F3 para buscadores
     Private Sub dgvDetalles_KeyDown(sender As Object, e As KeyEventArgs) Handles dgvDetalles.KeyDown
         Dim iPos As Integer
+        Dim nU, nP, nD, nI As Double
         ' F3 opens the same VAT or product picker as the Listado Productos toolbar button,
-        ' depending on the current column.
+        ' depending on the current column, and like it marks the record as changed.
         If e.KeyCode = Keys.F3 Then
+            mFichaChange = True
             If dgvDetalles.CurrentCell.ColumnIndex = dgvDetalles.Columns("Iva").Index Then
                 If ValCDbl(dgvDetalles("Prod_Id", dgvDetalles.CurrentRow.Index).Value) > 1 Then
                     frmFraFichaIVA.Tag = "Salir"
@@ -816,7 +821,7 @@ Public Class frmFraCampañas
                 frmFraFichaProductos.ShowDialog()
                 If SelectItem = True Then
                     iPos = dgvDetalles.CurrentRow.Index
-                    dgvDetalles("LineaAlb", iPos).Value = iPos
+                    dgvDetalles("LineaAlb", iPos).Value = iPos + 1
                     dgvDetalles("Doc", iPos).Value = "T"
                     dgvDetalles("Fam_Id", iPos).Value = regProd.Fam_Id
                     dgvDetalles("Fam", iPos).Value = regProd.FNombre
@@ -830,6 +835,17 @@ Public Class frmFraCampañas
                         dgvDetalles("Importe", iPos).Value = 0
                         dgvDetalles("Iva_Id", iPos).Value = regProd.Iva_Id
                         dgvDetalles("Iva", iPos).Value = regProd.Iva
+                        ' Importe is worked out as in the Listado Productos toolbar button.
+                        nU = ValCDbl(dgvDetalles("Unidades", iPos).Value)
+                        nP = ValCDbl(dgvDetalles("Precio", iPos).Value)
+                        nD = ValCDbl(dgvDetalles("Dto", iPos).Value)
+                        nI = nU * nP
+                        nI = FormatNum(nI, 2, True)
+                        If nD > 0 Then
+                            nI = nI - ((nI * nD) / 100)
+                        End If
+                        nI = FormatNum(nI, 2, True)
+                        dgvDetalles("Importe", iPos).Value = nI
                     End If
                     dgvDetalles.CurrentCell = dgvDetalles("Unidades", iPos)
                 End If
@@ -838,6 +854,7 @@ Public Class frmFraCampañas
         ' Supr clears the current cell's value without entering edit mode.
         If e.KeyCode = Keys.Delete Then           'Pulso tecla SUPRIMIR del teclado
             dgvDetalles.CurrentCell.Value = ""
+            mFichaChange = True
         End If
     End Sub
     ' ************************************************************************************************************************************

@@ -86,6 +86,11 @@ Public Class AlbaranesTests
         GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(caja, New Object() {New KeyPressEventArgs(tecla)})
     End Sub
 
+    ''' <summary>Pulsa la tecla en la rejilla (levanta su KeyDown, como el teclado).</summary>
+    Private Shared Sub PulsarTecla(ByVal rejilla As DataGridView, ByVal tecla As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(rejilla, New Object() {New KeyEventArgs(tecla)})
+    End Sub
+
     Private Shared Function Clientes() As Form
         Return Global.WindowsApplication1.My.MyProject.Forms.frmFraFichaClientes
     End Function
@@ -127,6 +132,48 @@ Public Class AlbaranesTests
         Assert.Equal(252.4, BaseDePrueba.Sql("SELECT Importe FROM Albaranes WHERE Numero = 1"))
         Assert.Equal(3L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles"))
         Assert.Equal(0.0, BaseDePrueba.Sql("SELECT Unidades FROM Detalles WHERE Concepto = 'Solo texto'"))
+        ' F3 en la rejilla da a la linea el numero de su fila.
+        f.dgvDetalles.CurrentCell = f.dgvDetalles("Concepto", 2)
+        ElegirProducto("CLAV00001")
+        PulsarTecla(f.dgvDetalles, Keys.F3)
+        Assert.Equal(3, CInt(f.dgvDetalles("LineaAlb", 2).Value))
+        Contestar(DialogResult.No)
+        f.Close()
+    End Sub
+
+    ''' <summary>Pulsa Guardar y dice si salió un aviso (que contesta Aceptar).</summary>
+    Private Shared Function GuardarConAviso(ByVal f As frmFraAlbaran) As Boolean
+        Dim t As Timer = Contestar(DialogResult.OK)
+        Pulsar(f.ToolStripButton19)
+        GuardarConAviso = Not t.Enabled
+        t.Stop()
+    End Function
+
+    <Fact>
+    Public Sub GuardarTrasUnGuardadoFallidoGuardaElAlbaran()
+        BaseConDatos()
+        Dim f As frmFraAlbaran = NuevoAlbaran(1)
+        AñadirProducto(f, 0, "TORN00001")
+        ' Sin el archivo de la base: se avisa y la ventana sigue.
+        Dim archivo As String = modSyroRex.strArchivo
+        IO.File.Move(archivo, archivo & ".fuera")
+        Dim avisado As Boolean = GuardarConAviso(f)
+        IO.File.Move(archivo & ".fuera", archivo)
+        Assert.True(avisado)
+        ' Las lineas no se graban: el albaran nuevo se deshace y el siguiente Guardar lo graba.
+        BaseDePrueba.Sql("CREATE TRIGGER sinLineas BEFORE INSERT ON Detalles BEGIN SELECT RAISE(ABORT, 'sin lineas'); END")
+        Assert.True(GuardarConAviso(f))
+        BaseDePrueba.Sql("DROP TRIGGER sinLineas")
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Albaranes"))
+        Assert.False(GuardarConAviso(f))
+        Assert.Equal(1L, BaseDePrueba.Sql("SELECT count(*) FROM Detalles WHERE Alb_Id IN (SELECT Alb_Id FROM Albaranes WHERE Numero = 1)"))
+        ' Rechazado por su fecha, se guarda con la fecha corregida.
+        f.txtFechaFra.Text = CStr(Now.Date.AddYears(1))
+        Assert.True(GuardarConAviso(f))
+        f.txtFechaFra.Text = CStr(Now.Date)
+        f.txtObservAlbaranInt.Text = "corregido"
+        Assert.False(GuardarConAviso(f))
+        Assert.Equal("corregido", BaseDePrueba.Sql("SELECT ObservAlb FROM Albaranes WHERE Numero = 1"))
         f.Close()
     End Sub
 
@@ -259,6 +306,33 @@ Public Class AlbaranesTests
         Global.WindowsApplication1.My.MyProject.Forms.MDIFra.mnuFactCampañas.PerformClick()
         Assert.Equal(3.0, BaseDePrueba.Sql("SELECT Unidades FROM CDFra WHERE CFra_Id = 1 AND Linea = 1"))
         Assert.Equal("A", BaseDePrueba.Sql("SELECT Doc FROM CFra WHERE Nombre = 'Uno'"))
+    End Sub
+
+    <Fact>
+    Public Sub CampañaConF3CalculaElImporteAvisaDeUnFalloYPideGuardarAlSalir()
+        BaseConDatos()
+        BaseDePrueba.Sql("INSERT INTO CFra(Nombre,Doc) VALUES ('Uno','A')")
+        BaseDePrueba.Sql("INSERT INTO CDFra(CFra_Id,Linea,Doc,Fam_Id,Prod_Id,Concepto,Unidades,Precio,Dto,Importe,Iva_Id) VALUES (1,1,'T',2,2,'Tornillo',1,100,0,100,2)")
+        Dim c As New frmFraCampañas()
+        c.Show()
+        c.TabControl1.SelectedIndex = 1
+        c.dgvDetalles.CurrentCell = c.dgvDetalles("Concepto", 0)
+        ElegirProducto("CLAV00001")
+        PulsarTecla(c.dgvDetalles, Keys.F3)
+        Assert.Equal(18.0, CDbl(c.dgvDetalles("Importe", 0).Value))
+        ' Una linea que la base no acepta se avisa.
+        BaseDePrueba.Sql("CREATE TRIGGER sinLineas BEFORE UPDATE ON CDFra BEGIN SELECT RAISE(ABORT, 'sin lineas'); END")
+        Dim t As Timer = Contestar(DialogResult.OK)
+        Pulsar(c.mnuFichaGuardar)
+        Dim avisado As Boolean = Not t.Enabled
+        t.Stop()
+        BaseDePrueba.Sql("DROP TRIGGER sinLineas")
+        Assert.True(avisado)
+        ' Al salir se ofrece guardar la linea elegida con F3.
+        t = Contestar(DialogResult.Yes)
+        c.Close()
+        t.Stop()
+        Assert.Equal(18.0, BaseDePrueba.Sql("SELECT Importe FROM CDFra WHERE Concepto = 'Clavo'"))
     End Sub
 
     <Fact>
