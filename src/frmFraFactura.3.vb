@@ -113,7 +113,8 @@ Partial Public Class frmFraFactura
                     dgvDetalles("Codigo", i).Value = regProd.Codigo
                     dgvDetalles("Concepto", i).Value = regProd.Nombre
 
-                    ' TEXT products keep whatever quantity, price and amount the row already had.
+                    ' TEXT products clear the quantity, price, amount and VAT, as a typed text line
+                    ' does.
                     If regProd.FNombre <> "TEXT" Then
                         dgvDetalles("Unidades", i).Value = regProd.Unidades
                         dgvDetalles("Precio", i).Value = regProd.Precio
@@ -135,6 +136,14 @@ Partial Public Class frmFraFactura
                         importe = FormatNum(importe, 2, True)
                         dgvDetalles("Importe", i).Value = importe
                         Recalcular()
+                    Else
+                        dgvDetalles("Unidades", i).Value = ""
+                        dgvDetalles("Precio", i).Value = ""
+                        dgvDetalles("Dto", i).Value = ""
+                        dgvDetalles("Importe", i).Value = ""
+                        dgvDetalles("Iva_Id", i).Value = 1
+                        dgvDetalles("Iva", i).Value = ""
+                        Recalcular()
                     End If
 
                     ' The caret moves to Unidades even for TEXT products.
@@ -145,9 +154,11 @@ Partial Public Class frmFraFactura
             End If
         End If
 
-        ' Delete clears the current cell without entering edit mode.
+        ' Delete clears the current cell without entering edit mode, and recalculates the line and
+        ' the totals as the end of an edit does.
         If e.KeyCode = Keys.Delete Then
             dgvDetalles.CurrentCell.Value = ""
+            dgvDetalles_CellEndEdit(dgvDetalles, New DataGridViewCellEventArgs(dgvDetalles.CurrentCell.ColumnIndex, dgvDetalles.CurrentCell.RowIndex))
         End If
 
         mFichaChange = True

@@ -123,8 +123,8 @@ Partial Public Class frmFraFactura
                         dgvDetalles("Prod_Id", row).Value = regProd.Prod_Id
                         dgvDetalles("Codigo", row).Value = regProd.Codigo
                         dgvDetalles("Concepto", row).Value = regProd.Nombre
-                        ' Text-only products fill just the description fields, with no units,
-                        ' price, discount or tax.
+                        ' Text-only products fill just the description fields, and clear the
+                        ' units, price, discount, amount and tax.
                         If regProd.FNombre <> "TEXT" Then
                             dgvDetalles("Unidades", row).Value = regProd.Unidades
                             dgvDetalles("Precio", row).Value = regProd.Precio
@@ -150,6 +150,14 @@ Partial Public Class frmFraFactura
                             If dto > 0 Then impor = impor - (impor * dto / 100)
                             impor = FormatNum(impor, 2, True)
                             dgvDetalles("Importe", row).Value = impor
+                            Recalcular()
+                        Else
+                            dgvDetalles("Unidades", row).Value = ""
+                            dgvDetalles("Precio", row).Value = ""
+                            dgvDetalles("Dto", row).Value = ""
+                            dgvDetalles("Importe", row).Value = ""
+                            dgvDetalles("Iva_Id", row).Value = 1
+                            dgvDetalles("Iva", row).Value = ""
                             Recalcular()
                         End If
                         ' The cursor goes to Unidades even for text lines.
@@ -288,6 +296,7 @@ Partial Public Class frmFraFactura
                         Next
                     End If
                 Next
+                Recalcular()
                 ' Datasets and adapters are released after the import.
                 dsCFra.Tables.Clear()
                 dsCFra = Nothing

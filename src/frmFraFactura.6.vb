@@ -412,7 +412,9 @@ Partial Public Class frmFraFactura
                             NumLin += 1
                         End If
                     Else
-                        If dgvVtos("ImpVto", i).Value > 0 Then
+                        ' A new receipt is added only when the due dates are regenerated; with the
+                        ' box unchecked it would carry nothing but its Numero.
+                        If dgvVtos("ImpVto", i).Value > 0 And chkVtos.Checked Then
                             regR = dSet.Tables("Recibos").NewRow
                             regR("Numero") = ValString("FRA " & Format(mregFra.numero, "0000"), 0, Nothing)
                             If chkVtos.Checked Then
@@ -450,28 +452,30 @@ Partial Public Class frmFraFactura
             mFichaChange = False
 
         Catch ex As Exception
-            ' After a failure the loaded number is forgotten. A later save therefore treats any
-            ' number as changed and reruns the duplicate check.
-            mregFra.numero = 0
-            dTran.Rollback()
+            ' After a failure the rollback leaves the stored invoice as it was, so the number it
+            ' had before this save comes back, and a new invoice gets its Fra_Id 0 again. Without
+            ' an open connection there is no transaction to roll back.
+            mregFra.numero = num_ant
+            If num_ant = 0 Then mregFra.Fra_Id = 0
+            If Not IsNothing(dTran) Then dTran.Rollback()
             MsgBox(ex.Message)
         End Try
 TerminarConDB:
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
 
-        ' Objects not created on the path taken are still Nothing here. The exception from
-        ' disposing one is absorbed by the empty catch, which also skips the disposals after it.
+        ' Objects not created on the path taken are still Nothing here, so only the ones that
+        ' exist are disposed.
         Try
             dSet.Tables.Clear()
             dSet.Dispose()
-            bdCmd.Dispose()
-            bdCmdD.Dispose()
-            bdCmdR.Dispose()
+            If Not IsNothing(bdCmd) Then bdCmd.Dispose()
+            If Not IsNothing(bdCmdD) Then bdCmdD.Dispose()
+            If Not IsNothing(bdCmdR) Then bdCmdR.Dispose()
 
-            dAdap.Dispose()
-            dAdapD.Dispose()
-            dAdapR.Dispose()
-            dTran.Dispose()
+            If Not IsNothing(dAdap) Then dAdap.Dispose()
+            If Not IsNothing(dAdapD) Then dAdapD.Dispose()
+            If Not IsNothing(dAdapR) Then dAdapR.Dispose()
+            If Not IsNothing(dTran) Then dTran.Dispose()
         Catch ex As Exception
         End Try
 

@@ -72,6 +72,33 @@ Public Class FacturasTests
         Return f
     End Function
 
+    ' Acepta cada aviso que salga hasta que se pare el Timer.
+    Private Shared Function Avisos() As Timer
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each v As Form In Application.OpenForms
+                                   If v.GetType().Name.Contains("MessageBox") AndAlso v.Visible Then v.DialogResult = DialogResult.OK : Exit For
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ' Cuando se abra la ficha de productos como lista, elige el del código dado.
+    Private Shared Sub ElegirProducto(ByVal codigo As String)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim p As frmFraFichaProductos = Formas.Forms.frmFraFichaProductos
+                               If Not p.Visible Then Return
+                               t.Stop()
+                               For Each fila As DataGridViewRow In p.dgvList.Rows
+                                   If CStr(fila.Cells("Codigo").Value) = codigo Then p.dgvList.CurrentCell = fila.Cells("Codigo")
+                               Next
+                               Pulsar(p.mnuFichaAceptar)
+                           End Sub
+        t.Start()
+    End Sub
+
     '---------------------------------------------------------------- trabajos
 
     <Fact>
@@ -178,6 +205,65 @@ Public Class FacturasTests
         Next
         Assert.Equal("1 2 3 4", CStr(BaseDePrueba.Sql("SELECT group_concat(FraNum, ' ') FROM (SELECT FraNum FROM Albaranes ORDER BY Numero)")))
         Assert.Equal("03-01|03-01|03-04|03-04", CStr(BaseDePrueba.Sql("SELECT group_concat(substr(Fecha, 6, 5), '|') FROM (SELECT Fecha FROM Facturas ORDER BY Numero)")))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub LasLineasRehacenLosTotalesAlBorrarAlPonerTextoYConLasCampañas()
+        Sembrar()
+        BaseDePrueba.Sql("INSERT INTO Productos VALUES (3, 'NOT000000', 'Nota', 0, 0, 0, 1, 1)")
+        BaseDePrueba.Sql("INSERT INTO CFra (CFra_Id, Nombre, Doc) VALUES (1, 'Verano', 'F')")
+        BaseDePrueba.Sql("INSERT INTO CDFra (CFra_Id, Linea, Doc, Fam_Id, Prod_Id, Concepto, Unidades, Precio, Dto, Importe, Iva_Id) VALUES (1, 1, 'F', 2, 2, 'Tornillo', 1, 10, 0, 10, 2)")
+        BaseDePrueba.Principal()
+        Formas.Forms.MDIFra.mnuFactFacturas.PerformClick()
+        Dim f As frmFraFactura = Formas.Forms.frmFraFactura
+        Dim g As DataGridView = f.dgvDetalles
+        Linea(f, 0, 2, 21, 10)
+        Assert.Equal("12,10", f.lblTotalFra.Text)
+        g.CurrentCell = g("Unidades", 0)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Delete)})
+        Assert.Equal("0,00", f.lblTotalFra.Text)
+        Linea(f, 0, 2, 21, 10)
+        g.CurrentCell = g("Concepto", 0)
+        ElegirProducto("NOT000000")
+        Pulsar(f.mnuDetListProd)
+        Assert.Equal("Nota", g("Concepto", 0).Value)
+        Assert.Equal("0,00", f.lblTotalFra.Text)
+        Pulsar(f.mnuDetProcCampañas)
+        Assert.Equal("12,10", f.lblTotalFra.Text)
+        Dim t As Timer = Avisos()                       ' se cierra sin guardar
+        f.Close()
+        t.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub NuevoConDatosNoDejaRecibosSinFactura()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 1, 10), 2, {2, 10})
+        Facturar(1)
+        Dim f As frmFraFactura = AbrirFactura(1)        ' los recibos de la factura 1 a la vista
+        Pulsar(f.mnuFichaNuevoD)
+        Pulsar(f.mnuFichaGuardar)
+        Assert.Equal(2L, BaseDePrueba.Sql("SELECT count(*) FROM Facturas"))
+        Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Recibos WHERE Fra_Id IS NULL"))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub UnaFacturaQueNoSePudoGuardarSeGuardaAlVolverLaBase()
+        Sembrar()
+        Albaran(1, DateSerial(Now.Year, 1, 10), 2, {2, 10})
+        Facturar(1)
+        Dim f As frmFraFactura = AbrirFactura(1)
+        f.txtObservFacturaInt.Text = "Revisada"
+        Dim base As String = modSyroRex.strArchivo
+        IO.File.Move(base, base & ".fuera")             ' la base no está al guardar
+        Dim t As Timer = Avisos()
+        Pulsar(f.mnuFichaGuardar)
+        IO.File.Move(base & ".fuera", base)
+        Pulsar(f.mnuFichaGuardar)
+        t.Stop()
+        Assert.Equal(1L, BaseDePrueba.Sql("SELECT count(*) FROM Facturas WHERE Numero = 1 AND ObservFra = 'Revisada'"))
         f.Close()
     End Sub
 
