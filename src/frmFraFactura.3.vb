@@ -155,8 +155,9 @@ Partial Public Class frmFraFactura
         End If
 
         ' Delete clears the current cell without entering edit mode, and recalculates the line and
-        ' the totals as the end of an edit does.
-        If e.KeyCode = Keys.Delete Then
+        ' the totals as the end of an edit does. A line of an albarán is not cleared, as it is not
+        ' edited here either.
+        If e.KeyCode = Keys.Delete AndAlso ValCDbl(dgvDetalles("Alb_Id", dgvDetalles.CurrentCell.RowIndex).Value) = 0 Then
             dgvDetalles.CurrentCell.Value = ""
             dgvDetalles_CellEndEdit(dgvDetalles, New DataGridViewCellEventArgs(dgvDetalles.CurrentCell.ColumnIndex, dgvDetalles.CurrentCell.RowIndex))
         End If

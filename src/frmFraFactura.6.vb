@@ -206,9 +206,12 @@ Partial Public Class frmFraFactura
             dAdap.FillSchema(dSet, SchemaType.Source, "Facturas")
             dAdap.Fill(dSet, "Facturas")
 
+            ' Each refusal below gives back the number the invoice had, so the caller does not
+            ' reopen another invoice under the refused one.
             If mregFra.Fra_Id = 0 Then
                 If numBD > 0 Then
                     MsgBox("No se pueden Grabar los datos." & vbCrLf & vbCrLf & "Ya existe una Factura con ese Numero.", MsgBoxStyle.OkOnly, "")
+                    mregFra.numero = num_ant
                     GoTo TerminarConDB
                 Else
                     reg = dSet.Tables("Facturas").NewRow
@@ -246,6 +249,7 @@ Partial Public Class frmFraFactura
                 Else
                     If numBD > 0 Then
                         MsgBox("No se pueden Grabar los datos." & vbCrLf & vbCrLf & "Ya existe una Factura con ese Numero.", MsgBoxStyle.OkOnly, "")
+                        mregFra.numero = num_ant
                         GoTo TerminarConDB
                     Else
                         ' A renumbered invoice is saved only after confirmation. Answering No
@@ -253,6 +257,7 @@ Partial Public Class frmFraFactura
                         If MsgBox("Se ha cambiado el Numero de la Factura." & vbCrLf & vbCrLf & _
                                   "¿Desea Guardar los cambios?", _
                                   MsgBoxStyle.YesNo, "") = MsgBoxResult.No Then
+                            mregFra.numero = num_ant
                             GoTo TerminarConDB
                         End If
                         reg = dSet.Tables("Facturas").Rows(0)

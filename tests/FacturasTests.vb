@@ -237,14 +237,23 @@ Public Class FacturasTests
     End Sub
 
     <Fact>
-    Public Sub NuevoConDatosNoDejaRecibosSinFactura()
+    Public Sub NuevoConDatosNoDejaRecibosSinFacturaNiTocaOtraFactura()
         Sembrar()
         Albaran(1, DateSerial(Now.Year, 1, 10), 2, {2, 10})
         Facturar(1)
         Dim f As frmFraFactura = AbrirFactura(1)        ' los recibos de la factura 1 a la vista
+        Dim g As DataGridView = f.dgvDetalles
+        g.CurrentCell = g("Unidades", 1)                 ' línea del albarán
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Delete)})
+        Assert.Equal("1", CStr(g("Unidades", 1).Value))
+        Dim t As Timer = Avisos()
         Pulsar(f.mnuFichaNuevoD)
+        f.txtNumFra.Text = "1"                          ' ya existe
         Pulsar(f.mnuFichaGuardar)
-        Assert.Equal(2L, BaseDePrueba.Sql("SELECT count(*) FROM Facturas"))
+        f.txtNumFra.Text = "2"
+        Pulsar(f.mnuFichaGuardar)
+        t.Stop()
+        Assert.Equal("1 2", CStr(BaseDePrueba.Sql("SELECT group_concat(Numero, ' ') FROM (SELECT Numero FROM Facturas ORDER BY Numero)")))
         Assert.Equal(0L, BaseDePrueba.Sql("SELECT count(*) FROM Recibos WHERE Fra_Id IS NULL"))
         f.Close()
     End Sub
