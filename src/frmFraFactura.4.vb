@@ -13,8 +13,10 @@ Partial Public Class frmFraFactura
                 dgvDetalles.CurrentCell = dgvDetalles.Item(dgvDetalles.CurrentCell.ColumnIndex, dgvDetalles.Rows.Count - 1)
             Case "Insertar Fila"
                 If IsNothing(dgvDetalles.CurrentCell) Then
+                    ' With no current cell there is no column to keep, so the cursor goes to the
+                    ' new row's first column.
                     dgvDetalles.Rows.Add()
-                    dgvDetalles.CurrentCell = dgvDetalles.Item(dgvDetalles.CurrentCell.ColumnIndex, dgvDetalles.Rows.Count - 1)
+                    dgvDetalles.CurrentCell = dgvDetalles.Item("LineaFra", dgvDetalles.Rows.Count - 1)
                 Else
                     Dim row As Integer = dgvDetalles.CurrentRow.Index
                     ' The new blank row goes above the current one, which shifts down, and the
