@@ -137,12 +137,7 @@ Partial Public Class frmFraFactura
                         dgvDetalles("Importe", i).Value = importe
                         Recalcular()
                     Else
-                        dgvDetalles("Unidades", i).Value = ""
-                        dgvDetalles("Precio", i).Value = ""
-                        dgvDetalles("Dto", i).Value = ""
-                        dgvDetalles("Importe", i).Value = ""
-                        dgvDetalles("Iva_Id", i).Value = 1
-                        dgvDetalles("Iva", i).Value = ""
+                        dgvDetalles_CellEndEdit(dgvDetalles, New DataGridViewCellEventArgs(dgvDetalles.Columns("Concepto").Index, i))
                         Recalcular()
                     End If
 

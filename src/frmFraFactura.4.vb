@@ -154,12 +154,7 @@ Partial Public Class frmFraFactura
                             dgvDetalles("Importe", row).Value = impor
                             Recalcular()
                         Else
-                            dgvDetalles("Unidades", row).Value = ""
-                            dgvDetalles("Precio", row).Value = ""
-                            dgvDetalles("Dto", row).Value = ""
-                            dgvDetalles("Importe", row).Value = ""
-                            dgvDetalles("Iva_Id", row).Value = 1
-                            dgvDetalles("Iva", row).Value = ""
+                            dgvDetalles_CellEndEdit(dgvDetalles, New DataGridViewCellEventArgs(dgvDetalles.Columns("Concepto").Index, row))
                             Recalcular()
                         End If
                         ' The cursor goes to Unidades even for text lines.
