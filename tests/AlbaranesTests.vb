@@ -86,11 +86,6 @@ Public Class AlbaranesTests
         GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(caja, New Object() {New KeyPressEventArgs(tecla)})
     End Sub
 
-    ''' <summary>Pulsa la tecla en la rejilla (levanta su KeyDown, como el teclado).</summary>
-    Private Shared Sub PulsarTecla(ByVal rejilla As DataGridView, ByVal tecla As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(rejilla, New Object() {New KeyEventArgs(tecla)})
-    End Sub
-
     Private Shared Function Clientes() As Form
         Return Global.WindowsApplication1.My.MyProject.Forms.frmFraFichaClientes
     End Function
@@ -135,7 +130,7 @@ Public Class AlbaranesTests
         ' F3 en la rejilla da a la linea el numero de su fila.
         f.dgvDetalles.CurrentCell = f.dgvDetalles("Concepto", 2)
         ElegirProducto("CLAV00001")
-        PulsarTecla(f.dgvDetalles, Keys.F3)
+        Tecla(f.dgvDetalles, Keys.F3)
         Assert.Equal(3, CInt(f.dgvDetalles("LineaAlb", 2).Value))
         Contestar(DialogResult.No)
         f.Close()
@@ -318,7 +313,7 @@ Public Class AlbaranesTests
         c.TabControl1.SelectedIndex = 1
         c.dgvDetalles.CurrentCell = c.dgvDetalles("Concepto", 0)
         ElegirProducto("CLAV00001")
-        PulsarTecla(c.dgvDetalles, Keys.F3)
+        Tecla(c.dgvDetalles, Keys.F3)
         Assert.Equal(18.0, CDbl(c.dgvDetalles("Importe", 0).Value))
         ' Una linea que la base no acepta se avisa.
         BaseDePrueba.Sql("CREATE TRIGGER sinLineas BEFORE UPDATE ON CDFra BEGIN SELECT RAISE(ABORT, 'sin lineas'); END")

@@ -64,6 +64,14 @@ Public Module BaseDePrueba
         GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton.Owner, New Object() {New ToolStripItemClickedEventArgs(boton)})
     End Sub
 
+    ''' <summary>Una tecla en el control, como la pulsa el usuario (KeyDown y, si hay carácter, KeyPress).</summary>
+    Public Sub Tecla(ByVal control As Control, ByVal tecla As Keys, Optional ByVal caracter As Char = Nothing)
+        Dim oculto As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(Control).GetMethod("OnKeyDown", oculto).Invoke(control, New Object() {New KeyEventArgs(tecla)})
+        If caracter <> Nothing Then GetType(Control).GetMethod("OnKeyPress", oculto).Invoke(control, New Object() {New KeyPressEventArgs(caracter)})
+        Application.DoEvents()
+    End Sub
+
     ''' <summary>Un clic en un botón, aunque su pestaña no esté a la vista (PerformClick no hace nada entonces).</summary>
     Public Sub Pulsar(ByVal boton As Button)
         GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, New Object() {EventArgs.Empty})

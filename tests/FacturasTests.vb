@@ -221,7 +221,7 @@ Public Class FacturasTests
         Linea(f, 0, 2, 21, 10)
         Assert.Equal("12,10", f.lblTotalFra.Text)
         g.CurrentCell = g("Unidades", 0)
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Delete)})
+        Tecla(g, Keys.Delete)
         Assert.Equal("0,00", f.lblTotalFra.Text)
         Linea(f, 0, 2, 21, 10)
         g.CurrentCell = g("Concepto", 0)
@@ -244,7 +244,7 @@ Public Class FacturasTests
         Dim f As frmFraFactura = AbrirFactura(1)        ' los recibos de la factura 1 a la vista
         Dim g As DataGridView = f.dgvDetalles
         g.CurrentCell = g("Unidades", 1)                 ' línea del albarán
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {New KeyEventArgs(Keys.Delete)})
+        Tecla(g, Keys.Delete)
         Assert.Equal("1", CStr(g("Unidades", 1).Value))
         Dim t As Timer = Avisos()
         Pulsar(f.mnuFichaNuevoD)

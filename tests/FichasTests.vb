@@ -8,12 +8,6 @@ Public Class FichasTests
 
     Private Const Oculto As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
-    ''' <summary>Una tecla en el control, como la pulsa el usuario (KeyDown y, si hay carácter, KeyPress).</summary>
-    Private Shared Sub Tecla(ByVal control As Control, ByVal tecla As Keys, Optional ByVal caracter As Char = Nothing)
-        GetType(Control).GetMethod("OnKeyDown", Oculto).Invoke(control, New Object() {New KeyEventArgs(tecla)})
-        If caracter <> Nothing Then GetType(Control).GetMethod("OnKeyPress", Oculto).Invoke(control, New Object() {New KeyPressEventArgs(caracter)})
-        Application.DoEvents()
-    End Sub
 
     ''' <summary>Pulsa el botón que abre el listado y, ya abierto, acepta en él la fila dada.</summary>
     Private Shared Sub Elegir(ByVal boton As Button, ByVal fila As Integer)
