@@ -1,22 +1,9 @@
-Imports System.Data.OleDb
-Imports System.Data.OleDb.OleDbConnection
-Imports System.Data.OleDb.OleDbDataAdapter
 Imports System.IO
 ''' <summary>
 ''' Main MDI window. It loads the database location at start and opens every other window from its
 ''' menus.
 ''' </summary>
 Public Class MDIFra
-    Dim GalleRexDataSet As DataSet
-    Dim GalleRexDataAdapter As OleDbDataAdapter
-    Dim strSQL As String
-    Dim ClientesCommand As OleDbCommand
-    Dim printDoc As String
-    Dim mregAlb As datAlb
-    Dim mregFP As datFP
-    Dim mregCli As datCli
-    Dim drow As DataRow
-    Dim maxLineaAlb As Integer
     ''' <summary>
     ''' Order at start: show the window, show the About box, set the defaults, read Config.dat,
     ''' check the database file, then open the database.
