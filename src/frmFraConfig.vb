@@ -1,7 +1,7 @@
 Imports System.IO
 
 Public Class frmFraConfig
-    Dim tiplblArhcivo As ToolTip
+    Dim tiplblArchivo As ToolTip
     Dim qry As String
 
     '---------------------------------------------------------------------------
@@ -42,8 +42,8 @@ Public Class frmFraConfig
         txtArchivoCopia.Text = ""
 
         ' The tooltip is created here because btnAbrirArchivo_Click updates it.
-        tiplblArhcivo = New ToolTip()
-        tiplblArhcivo.SetToolTip(lblArchivo, strArchivo)
+        tiplblArchivo = New ToolTip()
+        tiplblArchivo.SetToolTip(lblArchivo, strArchivo)
 
     End Sub
     '---------------------------------------------------------------------------
@@ -67,7 +67,7 @@ Public Class frmFraConfig
                 lblArchivo.Text = .FileName
                 strArchivo = .FileName
 
-                tiplblArhcivo.SetToolTip(lblArchivo, strArchivo)
+                tiplblArchivo.SetToolTip(lblArchivo, strArchivo)
 
                 Try
                     strDirArchivo = My.Computer.FileSystem.GetFileInfo(strArchivo).DirectoryName
