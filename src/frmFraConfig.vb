@@ -2,7 +2,7 @@ Imports System.IO
 
 Public Class frmFraConfig
     Dim tiplblArchivo As ToolTip
-    Dim qry As String
+    Dim strMsg As String
 
     '---------------------------------------------------------------------------
     Private Sub frmFraConfig_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -134,13 +134,13 @@ Public Class frmFraConfig
 
             strNuevoArchivo = My.Computer.FileSystem.CombinePath(strDirArchivo, txtArchivoCopia.Text)
 
-            qry = "Desea hacer una copia del archivo :" & vbCrLf
-            qry = qry & strArchivo & vbCrLf & vbCrLf
-            qry = qry & "en el archivo :" & vbCrLf
-            qry = qry & strNuevoArchivo & vbCrLf & vbCrLf
-            qry = qry & "Si el archivo ya existe, se sobreescribirá."
+            strMsg = "Desea hacer una copia del archivo :" & vbCrLf
+            strMsg = strMsg & strArchivo & vbCrLf & vbCrLf
+            strMsg = strMsg & "en el archivo :" & vbCrLf
+            strMsg = strMsg & strNuevoArchivo & vbCrLf & vbCrLf
+            strMsg = strMsg & "Si el archivo ya existe, se sobreescribirá."
 
-            If MsgBox(qry, MsgBoxStyle.YesNo, "") = MsgBoxResult.Yes Then
+            If MsgBox(strMsg, MsgBoxStyle.YesNo, "") = MsgBoxResult.Yes Then
                 ' The last argument allows overwriting an existing file, as the prompt above
                 ' warns.
                 My.Computer.FileSystem.CopyFile(strArchivo, strNuevoArchivo, True)
