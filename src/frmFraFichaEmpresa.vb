@@ -306,7 +306,6 @@ Public Class frmFraFichaEmpresa
     End Sub
     Private Sub txtNIF_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNIF.KeyPress
         Dim txt As TextBox
-        Dim s As String
         txt = CType(sender, TextBox)
 
         ' This runs for any typed character, so the record counts as changed even if the text ends
