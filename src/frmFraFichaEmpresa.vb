@@ -126,7 +126,6 @@ Public Class frmFraFichaEmpresa
     End Sub
 
     Private Sub ToolStrip1_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ToolStrip1.ItemClicked
-        Dim cmd As String
 
 
         ' Buttons are matched by their Text, so renaming one breaks this dispatch. Guardar is left
@@ -142,8 +141,7 @@ Public Class frmFraFichaEmpresa
             mFichaNew = False
         End If
 
-        cmd = e.ClickedItem.Text
-        Select Case cmd
+        Select Case e.ClickedItem.Text
             Case "Nuevo"
                 TabControl1.SelectedIndex = 1
                 ' This only clears the boxes; no row is added, so saving afterwards overwrites the
