@@ -30,7 +30,7 @@ Public Class frmFraFichaFam
 
     End Sub
 
-    Private Sub frmFraFichaFam_Load1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmFraFichaFam_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim instruccionSql As String
         Dim comandoBuilder As OleDbCommandBuilder
