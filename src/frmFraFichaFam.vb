@@ -426,7 +426,7 @@ Public Class frmFraFichaFam
         mFichaChange = True
 
         'Delete representado por chr(8)
-        If e.KeyChar = Convert.ToChar(8) Then
+        If e.KeyChar = Convert.ToChar(Keys.Back) Then
             Exit Sub
         End If
 
