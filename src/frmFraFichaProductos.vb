@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Data.Odbc
 Imports System.Data.OleDb
 
 ''' <summary>
