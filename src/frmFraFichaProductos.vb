@@ -9,7 +9,6 @@ Public Class frmFraFichaProductos
     Private daFicha As OleDb.OleDbDataAdapter
     Private daProd As OleDb.OleDbDataAdapter
     Private strSQL As String
-    Private cb As OleDbCommandBuilder
     ''' <summary>
     ''' Prod_Id of the record currently shown in the detail tab. MostrarDatos uses it to skip
     ''' reloading the same product.
