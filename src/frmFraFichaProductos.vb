@@ -556,11 +556,11 @@ Public Class frmFraFichaProductos
         mFichaChange = True
 
         ' Char 8 (Backspace) always passes through unchanged.
-        If Not e.KeyChar = Convert.ToChar(8) Then
+        If Not e.KeyChar = Convert.ToChar(Keys.Back) Then
             ' Space with a selection moves the caret to the end instead of replacing the selected
             ' text.
             If vText.SelectedText.Length > 0 Then
-                If e.KeyChar = Convert.ToChar(32) Then
+                If e.KeyChar = Convert.ToChar(Keys.Space) Then
                     vText.SelectionLength = 0
                     vText.SelectionStart = vText.TextLength
                     e.Handled = True
@@ -569,7 +569,7 @@ Public Class frmFraFichaProductos
             End If
             Select Case vText.Name
                 Case "txtCodigo"
-                    If e.KeyChar = Convert.ToChar(13) Then
+                    If e.KeyChar = Convert.ToChar(Keys.Enter) Then
                         vText.Text = ValCodigo(vText.Text, 9)
                     End If
 
@@ -581,7 +581,7 @@ Public Class frmFraFichaProductos
                         e.Handled = True
                     End If
                     ' Space toggles the field. "0" or "05" becomes empty, and "12" becomes "0".
-                    If e.KeyChar = Convert.ToChar(32) Then
+                    If e.KeyChar = Convert.ToChar(Keys.Space) Then
                         If vText.Text.StartsWith("0") Then
                             vText.Text = ""
                         Else
@@ -646,13 +646,13 @@ Public Class frmFraFichaProductos
     Private Sub txtFind_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtFind.KeyPress
         Dim vTextWhere As String
         ' Esc closes the find panel and leaves the current filter in place.
-        If e.KeyChar = Convert.ToChar(27) Then
+        If e.KeyChar = Convert.ToChar(Keys.Escape) Then
             e.Handled = True
             pnlFind.Hide()
             dgvList.Focus()
         End If
 
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             Try
                 vTextWhere = dgvList.Columns(mColumFiltro).Name
                 If dsBase.Tables("CoProductos").Columns(vTextWhere).DataType Is GetType(System.String) Then
