@@ -593,7 +593,7 @@ Public Class frmFraFichaProductos
                     ' A comma is stored as ".". If the text already has a dot, the key is
                     ' swallowed and the caret jumps to it. For example, "12.5" plus "," leaves the
                     ' text as is with the caret at 2.
-                    If e.KeyChar = Convert.ToString(",") Or e.KeyChar = Convert.ToString(".") Then
+                    If e.KeyChar = "," Or e.KeyChar = "." Then
                         e.KeyChar = "."
                         vPos = vText.Text.IndexOf(e.KeyChar)
                         If vPos >= 0 Then
