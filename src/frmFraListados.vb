@@ -738,12 +738,12 @@ Public Class frmFraListados
 
     Private Sub txtFind_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtFind.KeyPress
         'escape
-        If e.KeyChar = System.Convert.ToChar(27) Then
+        If e.KeyChar = System.Convert.ToChar(Keys.Escape) Then
             pnlFind.Hide()
             e.Handled = True
         End If
 
-        If e.KeyChar = System.Convert.ToChar(13) Then
+        If e.KeyChar = System.Convert.ToChar(Keys.Enter) Then
             ' Any error, such as an invalid filter expression, is shown in a message box. The
             ' previous filter stays.
             Try
