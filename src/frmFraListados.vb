@@ -354,7 +354,6 @@ Public Class frmFraListados
                     dgvListados.DataSource = dsListado.Tables(0).DefaultView
 
                     For Each oCol As DataGridViewColumn In dgvListados.Columns
-                        Dim cn As String = oCol.Name
                         oCol.Visible = False
                     Next
                     dgvListados.Columns("Nombre").Visible = True
@@ -389,7 +388,6 @@ Public Class frmFraListados
                     dgvListados.DataSource = dsListado.Tables(0).DefaultView
 
                     For Each oCol As DataGridViewColumn In dgvListados.Columns
-                        Dim cn As String = oCol.Name
                         oCol.Visible = False
                     Next
                     dgvListados.Columns("Nombre").Visible = True
@@ -430,7 +428,6 @@ Public Class frmFraListados
                     dgvListados.DataSource = dsListado.Tables(0).DefaultView
 
                     For Each oCol As DataGridViewColumn In dgvListados.Columns
-                        Dim cn As String = oCol.Name
                         oCol.Visible = False
                     Next
                     dgvListados.Columns("Nombre").Visible = True
@@ -479,7 +476,6 @@ Public Class frmFraListados
                     dgvListados.DataSource = dsListado.Tables(0).DefaultView
 
                     For Each oCol As DataGridViewColumn In dgvListados.Columns
-                        Dim cn As String = oCol.Name
                         oCol.Visible = False
                     Next
                     dgvListados.Columns("Nombre").Visible = True
@@ -515,7 +511,6 @@ Public Class frmFraListados
                     dgvListados.DataSource = dsListado.Tables(0).DefaultView
 
                     For Each oCol As DataGridViewColumn In dgvListados.Columns
-                        Dim cn As String = oCol.Name
                         oCol.Visible = False
                     Next
                     dgvListados.Columns("Nombre").Visible = True
@@ -550,7 +545,6 @@ Public Class frmFraListados
                     dgvListados.DataSource = dsListado.Tables(0).DefaultView
 
                     For Each oCol As DataGridViewColumn In dgvListados.Columns
-                        Dim cn As String = oCol.Name
                         oCol.Visible = False
                     Next
                     dgvListados.Columns("Nombre").Visible = True
