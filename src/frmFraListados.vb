@@ -26,9 +26,6 @@ Public Class frmFraListados
     Private mEstilo As Integer
     Private dsListado As DataSet
     Private daListado As OleDbDataAdapter
-    Private mAntReg As Long
-    Private mFichaChange As Boolean
-    Private mFichaNew As Boolean
 
     ''' <summary>
     ''' Set by a right-click on a column header. Only read once the search panel is open.
