@@ -577,36 +577,36 @@ Public Class frmFraListados
     ''' </summary>
     Private Sub ToolStrip1_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ToolStrip1.ItemClicked
 
-        Dim myCell As Integer
+        Dim fila As Integer
 
         Select Case e.ClickedItem.Text
             Case "Inicio"
                 If Not IsNothing(dgvListados.CurrentCell) Then
-                    myCell = dgvListados.CurrentCell.RowIndex
-                    If myCell > 0 Then
+                    fila = dgvListados.CurrentCell.RowIndex
+                    If fila > 0 Then
                         dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, 0)
                     End If
                 End If
             Case "Anterior"
                 If Not IsNothing(dgvListados.CurrentCell) Then
-                    myCell = dgvListados.CurrentCell.RowIndex
-                    If myCell > 0 Then
-                        myCell = myCell - 1
-                        dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, myCell)
+                    fila = dgvListados.CurrentCell.RowIndex
+                    If fila > 0 Then
+                        fila = fila - 1
+                        dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, fila)
                     End If
                 End If
             Case "Siguiente"
                 If Not IsNothing(dgvListados.CurrentCell) Then
-                    myCell = dgvListados.CurrentCell.RowIndex
-                    If myCell < dgvListados.RowCount - 1 Then
-                        myCell = myCell + 1
-                        dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, myCell)
+                    fila = dgvListados.CurrentCell.RowIndex
+                    If fila < dgvListados.RowCount - 1 Then
+                        fila = fila + 1
+                        dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, fila)
                     End If
                 End If
             Case "Ultimo"
                 If Not IsNothing(dgvListados.CurrentCell) Then
-                    myCell = dgvListados.CurrentCell.RowIndex
-                    If myCell < dgvListados.RowCount - 1 Then
+                    fila = dgvListados.CurrentCell.RowIndex
+                    If fila < dgvListados.RowCount - 1 Then
                         dgvListados.CurrentCell = dgvListados.Item(dgvListados.CurrentCell.ColumnIndex, dgvListados.RowCount - 1)
                     End If
                 End If
