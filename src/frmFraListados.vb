@@ -738,34 +738,34 @@ Public Class frmFraListados
             ' Any error, such as an invalid filter expression, is shown in a message box. The
             ' previous filter stays.
             Try
-                Dim stOrden As String = dgvListados.Columns(mColumFiltro).Name
+                Dim stFiltro As String = dgvListados.Columns(mColumFiltro).Name
                 ' Whether LIKE or a comparison is used depends on the DataTable column type, which
                 ' FillSchema supplies in Load.
-                If dsListado.Tables(0).Columns(stOrden).DataType Is GetType(String) Then
+                If dsListado.Tables(0).Columns(stFiltro).DataType Is GetType(String) Then
                     If txtFind.Text = "" Then
-                        stOrden = ""
+                        stFiltro = ""
                     Else
                         ' Matches the text anywhere in the value, with single quotes doubled:
                         ' O'Brien on Nombre gives "Nombre like '*O''Brien*'". Empty text clears
                         ' the filter.
-                        stOrden = stOrden & " like '*" & txtFind.Text.Replace("'", "''") & "*'"
+                        stFiltro = stFiltro & " like '*" & txtFind.Text.Replace("'", "''") & "*'"
                     End If
                 Else
                     If txtFind.Text = "" Then
-                        stOrden = ""
+                        stFiltro = ""
                     Else
                         ' With no comparison sign the text is an equality value: "100" on Importe
                         ' gives "Importe = 100". With a sign it is appended as written, so ">100"
                         ' gives "Importe >100".
                         If txtFind.Text.IndexOf("=") = -1 And txtFind.Text.IndexOf("<") = -1 And txtFind.Text.IndexOf(">") = -1 Then
-                            stOrden = stOrden & " = " & txtFind.Text
+                            stFiltro = stFiltro & " = " & txtFind.Text
                         Else
-                            stOrden = stOrden & " " & txtFind.Text
+                            stFiltro = stFiltro & " " & txtFind.Text
                         End If
                     End If
                 End If
                 ' consulta de tratamiento de cadenas
-                dsListado.Tables(0).DefaultView.RowFilter = stOrden
+                dsListado.Tables(0).DefaultView.RowFilter = stFiltro
                 ' Marks Enter as handled so the search box does not process it further.
                 e.Handled = True
                 pnlFind.Hide()
