@@ -100,7 +100,7 @@ Public Class frmFraListados
         ' The search panel appears only after a right-click on a column header.
         pnlFind.Visible = False
 
-        Dim myCon As OleDbCommand
+        Dim myCmd As OleDbCommand
 
         If mEstilo = 2 Then
             ToolStrip1.Visible = False
@@ -126,12 +126,12 @@ Public Class frmFraListados
             ' picking a row fills no record.
             Case "VerTabla"
                 mQryDs = "SELECT * FROM Detalles"
-                myCon = New OleDbCommand
-                myCon.Connection = ConexionConBD
-                myCon.CommandText = "SELECT * FROM Detalles WHERE Alb_Id = ?"
-                myCon.Parameters.Add("Alb_Id", OleDbType.Integer)
-                myCon.Parameters("Alb_Id").Value = 3
-                daListado = New OleDbDataAdapter(myCon)
+                myCmd = New OleDbCommand
+                myCmd.Connection = ConexionConBD
+                myCmd.CommandText = "SELECT * FROM Detalles WHERE Alb_Id = ?"
+                myCmd.Parameters.Add("Alb_Id", OleDbType.Integer)
+                myCmd.Parameters("Alb_Id").Value = 3
+                daListado = New OleDbDataAdapter(myCmd)
                 Debug.Print(daListado.SelectCommand.CommandText)
                 dsListado = New DataSet
                 ' AddWithKey with FillSchema brings in the key and the column types. The search
