@@ -372,8 +372,6 @@ Public Class frmFraFichaIVA
     End Sub
 
     Private Sub EliminarDatos()
-        Dim respuesta As Integer
-
         Try
             ' A new, unsaved record has no row to delete.
             If mFichaNew Then
@@ -391,8 +389,7 @@ Public Class frmFraFichaIVA
                 Return
             End If
 
-            respuesta = MsgBox("¿Desea Eliminar el Tipo de Iva?", MsgBoxStyle.YesNo)
-            If respuesta = MsgBoxResult.No Then
+            If MsgBox("¿Desea Eliminar el Tipo de Iva?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 Return
             End If
             dsBase.Tables("Iva").DefaultView(dgvList.CurrentCell.RowIndex).Delete()
