@@ -45,7 +45,7 @@ Public Class frmFraFichaIVA
         daFicha.FillSchema(dsBase, SchemaType.Source, "Iva")
         daFicha.Fill(dsBase, "Iva")
 
-        dgvList.DataSource = dsBase.Tables("IVa").DefaultView
+        dgvList.DataSource = dsBase.Tables("Iva").DefaultView
         dgvList.RowHeadersVisible = False
         dgvList.SelectionMode = DataGridViewSelectionMode.FullRowSelect
         dgvList.MultiSelect = False
