@@ -105,7 +105,7 @@ Public Class frmFraFichaIVA
     End Sub
 
     Private Sub ToolStrip1_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ToolStrip1.ItemClicked
-        Dim mFila As Integer
+        Dim fila As Integer
 
         ' Guardar and Eliminar skip this prompt because they act on the pending edits themselves.
         If mFichaChange And e.ClickedItem.Text <> "Eliminar" And e.ClickedItem.Text <> "Guardar" Then
@@ -121,8 +121,8 @@ Public Class frmFraFichaIVA
         Select Case e.ClickedItem.Text
             Case "Inicio"
                 If Not IsNothing(dgvList.CurrentCell) Then
-                    mFila = dgvList.CurrentCell.RowIndex
-                    If mFila > 0 Then
+                    fila = dgvList.CurrentCell.RowIndex
+                    If fila > 0 Then
                         ' CurrentCell cannot be a cell in a hidden column, so this relies on
                         ' column 1 being visible.
                         dgvList.CurrentCell = dgvList(1, 0)
@@ -131,26 +131,26 @@ Public Class frmFraFichaIVA
                 End If
             Case "Anterior"
                 If Not IsNothing(dgvList.CurrentCell) Then
-                    mFila = dgvList.CurrentCell.RowIndex
-                    If mFila > 0 Then
-                        mFila = mFila - 1
-                        dgvList.CurrentCell = dgvList(1, mFila)
+                    fila = dgvList.CurrentCell.RowIndex
+                    If fila > 0 Then
+                        fila = fila - 1
+                        dgvList.CurrentCell = dgvList(1, fila)
                         MostrarDatos()
                     End If
                 End If
             Case "Siguiente"
                 If Not IsNothing(dgvList.CurrentCell) Then
-                    mFila = dgvList.CurrentCell.RowIndex
-                    If mFila < dgvList.RowCount - 1 Then
-                        mFila = mFila + 1
-                        dgvList.CurrentCell = dgvList(1, mFila)
+                    fila = dgvList.CurrentCell.RowIndex
+                    If fila < dgvList.RowCount - 1 Then
+                        fila = fila + 1
+                        dgvList.CurrentCell = dgvList(1, fila)
                         MostrarDatos()
                     End If
                 End If
             Case "Ultimo"
                 If Not IsNothing(dgvList.CurrentCell) Then
-                    mFila = dgvList.CurrentCell.RowIndex
-                    If mFila < dgvList.RowCount - 1 Then
+                    fila = dgvList.CurrentCell.RowIndex
+                    If fila < dgvList.RowCount - 1 Then
                         dgvList.CurrentCell = dgvList(1, dgvList.RowCount - 1)
                         MostrarDatos()
                     End If
