@@ -409,8 +409,8 @@ Public Class frmFraFichaIVA
     End Sub
 
     Private Sub txtNombre_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtNombre.GotFocus, txtIva.GotFocus, txtRec.GotFocus
-        Dim mText As TextBox = DirectCast(sender, TextBox)
-        mText.SelectAll()
+        Dim txt As TextBox = DirectCast(sender, TextBox)
+        txt.SelectAll()
     End Sub
 
     Private Sub txtNombre_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtNombre.KeyDown, txtIva.KeyDown, txtRec.KeyDown
@@ -418,7 +418,7 @@ Public Class frmFraFichaIVA
     End Sub
 
     Private Sub txtNombre_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNombre.KeyPress, txtIva.KeyPress, txtRec.KeyPress
-        Dim mText As TextBox = DirectCast(sender, TextBox)
+        Dim txt As TextBox = DirectCast(sender, TextBox)
         Dim listaCar As String
         Dim index As Integer
         mFichaChange = True
@@ -428,24 +428,24 @@ Public Class frmFraFichaIVA
         End If
 
         'Se selecciona algo del texto
-        If mText.SelectedText.Length > 0 Then
+        If txt.SelectedText.Length > 0 Then
             'Quiere Sustituirlo por un espacio
             If e.KeyChar = Convert.ToChar(Keys.Space) Then
-                mText.SelectionLength = 0
-                mText.SelectionStart = mText.TextLength
+                txt.SelectionLength = 0
+                txt.SelectionStart = txt.TextLength
                 e.Handled = True
                 Return
             End If
         End If
 
-        Select Case mText.Name
+        Select Case txt.Name
             Case "txtIva", "txtRec"
                 ' Space toggles the box: "0" or "0.5" becomes empty, "21" becomes "0".
                 If e.KeyChar = Convert.ToChar(Keys.Space) Then
-                    If mText.Text.StartsWith("0") Then
-                        mText.Text = ""
+                    If txt.Text.StartsWith("0") Then
+                        txt.Text = ""
                     Else
-                        mText.Text = "0"
+                        txt.Text = "0"
                     End If
                     e.Handled = True
                     Return
@@ -461,9 +461,9 @@ Public Class frmFraFichaIVA
                 ' caret moves to it, so "21.5" with the caret at the end moves it to index 2.
                 If e.KeyChar = "," Or e.KeyChar = "." Then
                     e.KeyChar = "."
-                    index = mText.Text.IndexOf(e.KeyChar)
+                    index = txt.Text.IndexOf(e.KeyChar)
                     If index >= 0 Then
-                        mText.SelectionStart = index
+                        txt.SelectionStart = index
                         e.Handled = True
                     End If
                 End If
@@ -471,13 +471,13 @@ Public Class frmFraFichaIVA
     End Sub
 
     Private Sub txtNombre_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtNombre.LostFocus, txtIva.LostFocus, txtRec.LostFocus
-        Dim mText As TextBox = DirectCast(sender, TextBox)
+        Dim txt As TextBox = DirectCast(sender, TextBox)
         ' An empty percentage becomes "0" so the required-field checks in GuardarDatos pass.
-        mText.SelectionLength = 0
-        Select Case mText.Name
+        txt.SelectionLength = 0
+        Select Case txt.Name
             Case "txtIva", "txtRec"
-                If mText.Text.Trim = "" Then
-                    mText.Text = "0"
+                If txt.Text.Trim = "" Then
+                    txt.Text = "0"
                 End If
         End Select
     End Sub
