@@ -483,7 +483,7 @@ Public Class frmFraFichaIVA
     End Sub
 
     Private Sub txtFind_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtFind.KeyPress
-        Dim mFiltro As String
+        Dim strFiltro As String
         If e.KeyChar = Convert.ToChar(Keys.Escape) Then
             e.Handled = True
             pnlFind.Hide()
@@ -491,32 +491,32 @@ Public Class frmFraFichaIVA
         End If
         If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             Try
-                mFiltro = dgvList.Columns(mColumFiltro).Name
+                strFiltro = dgvList.Columns(mColumFiltro).Name
                 ' String columns match anywhere via LIKE '*text*' with single quotes doubled, and
                 ' an empty text clears the filter.
-                If dsBase.Tables(0).Columns(mFiltro).DataType Is GetType(System.String) Then
+                If dsBase.Tables(0).Columns(strFiltro).DataType Is GetType(System.String) Then
                     If txtFind.Text = "" Then
-                        mFiltro = ""
+                        strFiltro = ""
                     Else
-                        mFiltro = mFiltro & " like '*" & txtFind.Text.Replace("'", "''") & "*'"
+                        strFiltro = strFiltro & " like '*" & txtFind.Text.Replace("'", "''") & "*'"
                     End If
                 Else
                     If txtFind.Text = "" Then
-                        mFiltro = ""
+                        strFiltro = ""
                     Else
                         ' Plain numbers become an equality test, so "21" on iva gives "iva = 21";
                         ' text with =, < or > is appended as typed, so ">10" gives "iva >10".
                         If txtFind.Text.IndexOf("=") = -1 And txtFind.Text.IndexOf("<") = -1 And txtFind.Text.IndexOf(">") = -1 Then
-                            mFiltro = mFiltro & " = " & txtFind.Text
+                            strFiltro = strFiltro & " = " & txtFind.Text
                         Else
-                            mFiltro = mFiltro & " " & txtFind.Text
+                            strFiltro = strFiltro & " " & txtFind.Text
                         End If
                     End If
                 End If
                 ' Tables(0).DefaultView is the grid's data source, so the filter shows
                 ' immediately; an invalid expression throws, its message is shown, and the
                 ' previous filter stays in place.
-                dsBase.Tables(0).DefaultView.RowFilter = mFiltro
+                dsBase.Tables(0).DefaultView.RowFilter = strFiltro
                 e.Handled = True
                 pnlFind.Hide()
                 dgvList.Focus()
