@@ -874,7 +874,6 @@ Public Class frmFraFichaClientes
                     ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNombre.KeyPress
 
         Dim TextBox1 As TextBox
-        Dim Nombre As String
 
         TextBox1 = CType(sender, TextBox)
         mFichaChange = True
@@ -896,8 +895,7 @@ Public Class frmFraFichaClientes
                 End If
             End If
 
-            Nombre = TextBox1.Name
-            Select Case Nombre
+            Select Case TextBox1.Name
 
                 ' Controls are matched by Name, so renaming txtCodigo stops Enter from running
                 ' ValCodigo on it.
