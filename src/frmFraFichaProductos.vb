@@ -551,7 +551,7 @@ Public Class frmFraFichaProductos
 
     Private Sub txtNombre_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNombre.KeyPress, txtFamilia.KeyPress, txtIva.KeyPress, txtUnidades.KeyPress, txtPrecio.KeyPress, txtDto.KeyPress, txtCodigo.KeyPress
         Dim vText As TextBox = sender
-        Dim resultado As String
+        Dim listaCar As String
         Dim vPos As Integer
         mFichaChange = True
 
@@ -576,8 +576,8 @@ Public Class frmFraFichaProductos
                 ' Numeric fields accept only digits, "." and ",". The Space branch below still
                 ' runs even though the character was already rejected.
                 Case "txtUnidades", "txtPrecio", "txtDto"
-                    resultado = "1234567890.,"
-                    If resultado.IndexOf(e.KeyChar) = -1 Then
+                    listaCar = "1234567890.,"
+                    If listaCar.IndexOf(e.KeyChar) = -1 Then
                         e.Handled = True
                     End If
                     ' Space toggles the field. "0" or "05" becomes empty, and "12" becomes "0".
