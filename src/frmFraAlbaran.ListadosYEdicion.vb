@@ -260,12 +260,11 @@ Partial Public Class frmFraAlbaran
                             dgvDetalles("Iva", indice).Value = regProd.Iva
                         End If
 
-                        ' prc takes Unidades and uds takes Precio here; only their product is
-                        ' used, so Importe matches the CellEndEdit result.
-                        prc = ValCDbl(dgvDetalles("Unidades", indice).Value)
-                        uds = ValCDbl(dgvDetalles("Precio", indice).Value)
+                        ' Importe is worked out as in CellEndEdit.
+                        uds = ValCDbl(dgvDetalles("Unidades", indice).Value)
+                        prc = ValCDbl(dgvDetalles("Precio", indice).Value)
                         dto = ValCDbl(dgvDetalles("Dto", indice).Value)
-                        imp = prc * uds
+                        imp = uds * prc
                         imp = FormatNum(imp, 2, True)
                         If dto > 0 Then
                             imp = imp - (imp * dto / 100)
