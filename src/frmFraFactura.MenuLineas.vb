@@ -38,11 +38,11 @@ Partial Public Class frmFraFactura
                     Recalcular()
                 End If
             Case "Borrar Todo"
-                For Each celda As DataGridViewRow In dgvDetalles.Rows
-                    If ValCDbl(dgvDetalles("Alb_Id", celda.Index).Value) = 0 Then
-                        For Each Detcelda As DataGridViewCell In dgvDetalles.Rows(celda.Index).Cells
-                            If dgvDetalles.Columns(Detcelda.ColumnIndex).Name <> "LineaFra" And dgvDetalles.Columns(Detcelda.ColumnIndex).Name <> "Doc" Then
-                                Detcelda.Value = ""
+                For Each fila As DataGridViewRow In dgvDetalles.Rows
+                    If ValCDbl(dgvDetalles("Alb_Id", fila.Index).Value) = 0 Then
+                        For Each celda As DataGridViewCell In dgvDetalles.Rows(fila.Index).Cells
+                            If dgvDetalles.Columns(celda.ColumnIndex).Name <> "LineaFra" And dgvDetalles.Columns(celda.ColumnIndex).Name <> "Doc" Then
+                                celda.Value = ""
                             End If
                         Next
                         Recalcular()
