@@ -6,12 +6,12 @@ Partial Public Class frmFraFactura
 
 #Region "Calcular Importes"
     Private Sub Recalcular()
-        Dim cm, cd, cc, cr, ip As Double
-        Dim ci As DataGridViewRow
+        Dim nBase, nTotal, nCuota, nRec, nImporte As Double
+        Dim fila As DataGridViewRow
         Dim i As Integer
-        cm = 0.0
-        cd = 0.0
-        cc = 0.0
+        nBase = 0.0
+        nTotal = 0.0
+        nCuota = 0.0
 
         tBase = 0.0
         tIva = 0.0
@@ -27,42 +27,41 @@ Partial Public Class frmFraFactura
         ' Any failure on a line ends the loop, and the totals keep only the lines read before it.
         Try
 
-            For Each ci In dgvDetalles.Rows
-                ip = ValCDbl(ci.Cells("Importe").Value)
+            For Each fila In dgvDetalles.Rows
+                nImporte = ValCDbl(fila.Cells("Importe").Value)
 
-                Dim cIva As Double = ValCDbl(ci.Cells("Iva_Id").Value)
-                Dim cIP As Double = ValCDbl(ci.Cells("Iva").Value)
-                cm = FormatNum(ip, 2)
-                cc = 0.0
+                Dim nIva As Double = ValCDbl(fila.Cells("Iva_Id").Value)
+                nBase = FormatNum(nImporte, 2)
+                nCuota = 0.0
 
 
                 ' A line with no VAT id, or an id not found in LIva, adds only its net amount,
                 ' with no VAT or surcharge.
-                If cIva > 0 Then
+                If nIva > 0 Then
                     For i = 0 To UBound(LIva)
-                        If cIva = LIva(i).Iva_Id Then
+                        If nIva = LIva(i).Iva_Id Then
                             ' VAT is rounded per line before being added to its rate's total, so a
                             ' rate's VAT is a sum of rounded line amounts.
-                            cc = cm * LIva(i).Iva / 100
-                            cc = FormatNum(cc, 2)
-                            LIva(i).base += cm
-                            LIva(i).civa += cc
+                            nCuota = nBase * LIva(i).Iva / 100
+                            nCuota = FormatNum(nCuota, 2)
+                            LIva(i).base += nBase
+                            LIva(i).civa += nCuota
                             ' The surcharge applies only when the invoice's VAT regime id is 2.
                             If mregFra.RIva_Id = 2 Then
-                                cr = FormatNum(cm * LIva(i).Rec / 100, 2)
-                                LIva(i).crec += cr
-                                cc += cr
+                                nRec = FormatNum(nBase * LIva(i).Rec / 100, 2)
+                                LIva(i).crec += nRec
+                                nCuota += nRec
                             End If
                         End If
                     Next
                 End If
 
-                cd = cm + cc
-                cd = FormatNum(cd, 2)
+                nTotal = nBase + nCuota
+                nTotal = FormatNum(nTotal, 2)
 
-                tBase += cm
-                tIva += cc
-                tImporte += cd
+                tBase += nBase
+                tIva += nCuota
+                tImporte += nTotal
 
             Next
 
