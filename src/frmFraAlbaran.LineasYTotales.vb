@@ -305,7 +305,7 @@ Partial Public Class frmFraAlbaran
         ' y volver a recalcular IIVa para mostrarlo en la pestaña de Iva
         ' y recalcular los vencimientos
         Dim iRow As Integer
-        Dim CIva As Double = 0
+        Dim nBase As Double = 0
         Dim Importe As Double = 0
 
         tBase = 0
@@ -324,34 +324,32 @@ Partial Public Class frmFraAlbaran
         ' recalcular linea a linea la Base e importe de Iva y el acumulado
         Try
             Dim Cantidad As Double
-            Dim PIva As Double
             Dim CIvaL As Double = 0
-            Dim regCDFra As DataGridViewRow
+            Dim fila As DataGridViewRow
 
-            For Each regCDFra In dgvDetalles.Rows
-                Cantidad = ValCDbl(regCDFra.Cells("Importe").Value)
-                Dim nIva As Double = ValCDbl(regCDFra.Cells("Iva_Id").Value)
-                PIva = ValCDbl(regCDFra.Cells("Iva").Value)
+            For Each fila In dgvDetalles.Rows
+                Cantidad = ValCDbl(fila.Cells("Importe").Value)
+                Dim nIva As Double = ValCDbl(fila.Cells("Iva_Id").Value)
 
                 ' Each line's base is rounded to 2 decimals before its VAT is taken, and that VAT
                 ' is rounded again. The totals are therefore sums of rounded line amounts: 10.00
                 ' at 21% adds 2.10 to both the line and the rate.
-                CIva = Cantidad
-                CIva = FormatNum(CIva, 2, True)
+                nBase = Cantidad
+                nBase = FormatNum(nBase, 2, True)
                 CIvaL = 0
 
                 If nIva > 0 Then
                     For iRow = 0 To UBound(LIva)
                         If nIva = LIva(iRow).Iva_Id Then
-                            CIvaL = CIva * LIva(iRow).Iva / 100
+                            CIvaL = nBase * LIva(iRow).Iva / 100
                             CIvaL = FormatNum(CIvaL, 2, True)
-                            LIva(iRow).Base += CIva
+                            LIva(iRow).Base += nBase
                             LIva(iRow).cIva += CIvaL
                             ' The surcharge is added only when RIva_Id is 2. It is summed per rate
                             ' in cRec and also counted into the line's tax amount, so it reaches
                             ' tIva and tImporte.
                             If mregAlb.RIva_Id = 2 Then
-                                Dim cRecL As Double = FormatNum(CIva * LIva(iRow).Rec / 100, 2, True)
+                                Dim cRecL As Double = FormatNum(nBase * LIva(iRow).Rec / 100, 2, True)
                                 LIva(iRow).cRec += cRecL
                                 CIvaL = CIvaL + cRecL
                             End If
@@ -359,9 +357,9 @@ Partial Public Class frmFraAlbaran
                     Next
                 End If
 
-                Importe = CIva + CIvaL
+                Importe = nBase + CIvaL
                 Importe = FormatNum(Importe, 2, True)
-                tBase += CIva
+                tBase += nBase
                 tIva += CIvaL
                 tImporte += Importe
             Next
