@@ -101,7 +101,7 @@ Partial Public Class frmFraFactura
         Dim strAllowed As String
 
         ' RETURN.
-        If e.KeyChar = Convert.ToChar(13) Then ' RETURN.
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then ' RETURN.
             ' Seleccionamos la Ficha.
             If mNumFraChange Then
                 ' Text that is empty or not a number gives zero or less and starts a new invoice
@@ -134,7 +134,7 @@ Partial Public Class frmFraFactura
         mNumFraChange = True
 
         ' BACKSPACE.
-        If e.KeyChar = Convert.ToChar(8) Then
+        If e.KeyChar = Convert.ToChar(Keys.Back) Then
             ' Nothing to do.
         Else
             strAllowed = "1234567890"
@@ -157,11 +157,11 @@ Partial Public Class frmFraFactura
         mFichaChange = True
 
         ' BACKSPACE.
-        If e.KeyChar = Convert.ToChar(8) Then
+        If e.KeyChar = Convert.ToChar(Keys.Back) Then
             ' Nothing to do.
         Else
             ' RETURN.
-            If e.KeyChar = Convert.ToChar(13) Then ' RETURN.
+            If e.KeyChar = Convert.ToChar(Keys.Enter) Then ' RETURN.
                 ' Nos situamos al final.
                 txtFechaFra.SelectionLength = 0
                 ' Format

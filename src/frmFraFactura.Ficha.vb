@@ -17,8 +17,8 @@ Partial Public Class frmFraFactura
     Private Sub frmFraFactura_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         If mFichaChange = True Then
-            ' Style 4 is Yes/No; answering No closes without saving.
-            If MsgBox("¿Desea Guardar los cambios?", 4, "") = vbYes Then
+            ' Answering No closes without saving.
+            If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo, "") = vbYes Then
                 GuardarFactura()
             End If
         End If
@@ -273,7 +273,7 @@ Partial Public Class frmFraFactura
         ' "Guardar" saves anyway and "Eliminar" throws the invoice away, so only the other buttons
         ' ask about unsaved changes first.
         If mFichaChange = True And e.ClickedItem.Text <> "Eliminar" And e.ClickedItem.Text <> "Guardar" Then
-            If MsgBox("¿Desea Guardar los cambios?", 4, "") = vbYes Then
+            If MsgBox("¿Desea Guardar los cambios?", MsgBoxStyle.YesNo, "") = vbYes Then
                 GuardarFactura()
                 ' The invoice is reloaded by its number after saving, so the screen shows what was
                 ' stored; numero stays 0 while it has never been saved.
@@ -331,7 +331,7 @@ Partial Public Class frmFraFactura
                         strMensaje = strMensaje & "NO se Eliminarán los Vencimientos de la Factura."
                     End If
 
-                    If MsgBox(strMensaje, 4, "") = vbYes Then
+                    If MsgBox(strMensaje, MsgBoxStyle.YesNo, "") = vbYes Then
                         frmFraMensaje.lblMensaje.Text = "Eliminando la Factura." & vbCrLf & vbCrLf & "¡Espere por favor!"
                         frmFraMensaje.Show()
                         EliminarFactura(mregFra.numero, 0, chkVtos.Checked)
@@ -461,7 +461,7 @@ Partial Public Class frmFraFactura
         '-->Comprobamos que la linea NO sea de un Albaran
         If ValCDbl(dgvDetalles.Item("Alb_Id", e.RowIndex).Value) > 0 Then
             MsgBox("La Linea de Detalle pertenece a un Albaran y no se puede Modificar" & vbCrLf & vbCrLf & _
-                   "Vaya a Albaranes para poder modificarlo.", 0, "")
+                   "Vaya a Albaranes para poder modificarlo.", MsgBoxStyle.OkOnly, "")
             e.Cancel = True
             Exit Sub
         End If
