@@ -1,5 +1,3 @@
-Imports WindowsApplication1.modSyroRex
-
 Partial Public Class frmFraAlbaran
     Inherits System.Windows.Forms.Form
 

@@ -1,12 +1,5 @@
 Imports System.Data.OleDb
 
-Imports System.Math
-Imports System.Drawing.Printing
-
-Imports System.Timers
-Imports System.Timers.Timer
-Imports System.ComponentModel
-
 
 Partial Public Class frmFraFactura
 

@@ -1,6 +1,3 @@
-Imports System.Windows.Forms.DataGridView
-Imports System.Data.OleDb
-
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frmFraFactura
     Inherits System.Windows.Forms.Form
