@@ -8,7 +8,6 @@ Public Class frmFraCampañas
     Dim daCampañas As OleDb.OleDbDataAdapter
     Dim daConceptos As OleDb.OleDbDataAdapter
 
-    Dim mAntReg As Long
     Dim mFichaChange As Boolean
     Dim mFichaNew As Boolean
     Dim WithEvents currentEditor As Control
@@ -185,7 +184,6 @@ Public Class frmFraCampañas
         '							Aqui terminan las modificaciones de la parte ficha 
         '	*****************************************************************************************************************************************
         txtFicha.ReadOnly = True
-        mAntReg = -1
         mFichaChange = False
         mFichaNew = False
         ' SelectItem is checked after each picker dialog closes.
@@ -512,9 +510,7 @@ Public Class frmFraCampañas
     Private Sub GuardarDatos()
         Dim sSql As String
         Dim iPos, ii, iRows As Integer
-        Dim bUpd As Boolean
 
-        Dim dbCelda As DataGridViewCell
         Dim fBase As DataRow
         Dim daComandos As OleDb.OleDbDataAdapter
         Dim cmdBuilder As OleDb.OleDbCommandBuilder
@@ -560,7 +556,6 @@ Public Class frmFraCampañas
                 iRows = dgvDetalles.RowCount
                 ii = dsBase.Tables("CDFra").Rows.Count
                 iPos = 0
-                bUpd = False
                 'validamos la grid y eliminamos las filas vacias si existen
                 For s = iRows - 1 To 0 Step -1
                     If ValString(dgvDetalles("Concepto", s).Value, 0, "") = "" Then
@@ -581,7 +576,6 @@ Public Class frmFraCampañas
                 ' 4 are updated and 2 rows are inserted.
                 For s = 0 To iRows - 1
                     If iPos <= ii - 1 Then
-                        bUpd = True
                         fBase = dsBase.Tables("CDFra").Rows(iPos)
                         fBase("Linea") = dgvDetalles("LineaAlb", s).Value
                         fBase("Doc") = dgvDetalles("Doc", s).Value
@@ -607,7 +601,6 @@ Public Class frmFraCampañas
                         fBase = Nothing
                         iPos = iPos + 1
                     Else
-                        bUpd = False
                         fBase = dsBase.Tables("CDFra").NewRow()
                         fBase("Linea") = dgvDetalles("LineaAlb", s).Value
                         fBase("Doc") = dgvDetalles("Doc", s).Value
