@@ -535,7 +535,7 @@ Public Class frmFraCampañas
                 txtFicha.ReadOnly = True
             Else
                 'actualizar 
-                If ValCDbl(regCFra.CFra_Id) = 0 Then Exit Sub
+                If regCFra.CFra_Id = 0 Then Exit Sub
 
                 ' The campaign's stored lines are loaded into a "CDFra" table with their key.
                 ' These existing rows are reused below instead of being deleted and reinserted.

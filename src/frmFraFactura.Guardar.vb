@@ -68,7 +68,7 @@ Partial Public Class frmFraFactura
         Dim numero As Long = ValCDbl(txtNumFra.Text)
         ' The number the invoice had when loaded, or 0 for a new one. Comparing it with numero
         ' tells an edit apart from a renumbering.
-        Dim num_ant As Long = ValCDbl(mregFra.numero)
+        Dim num_ant As Long = mregFra.numero
 
         If numero < 1 Or numero > 10000 Then
             MsgBox("Número de factura no válido." & vbCrLf & _
