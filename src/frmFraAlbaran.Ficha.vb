@@ -247,13 +247,13 @@ Partial Public Class frmFraAlbaran
                     MsgBox("Para Facturar el Albaran antes debe Guardar los Datos.", , "")
                 Else
                     ' A zero or non-numeric value in txtNumFra makes the button do nothing.
-                    Dim vNumFra As Integer = ValCDbl(txtNumFra.Text)
-                    If vNumFra > 0 Then
-                        Dim pNumAlb As Long = vNumFra, pAlb_Id As Long = 0
+                    Dim vNumAlb As Integer = ValCDbl(txtNumFra.Text)
+                    If vNumAlb > 0 Then
+                        Dim pNumAlb As Long = vNumAlb, pAlb_Id As Long = 0
                         FacturarAlbaran(pNumAlb, pAlb_Id, FechaFra.FecAlb, Now.Date, False, False, True, True)
                         ' The note reopened is whatever number pNumAlb holds after the call.
-                        vNumFra = pNumAlb
-                        AbrirAlbaran(vNumFra)
+                        vNumAlb = pNumAlb
+                        AbrirAlbaran(vNumAlb)
                     End If
                 End If
             Case "AlbaranQuitar"
@@ -262,12 +262,12 @@ Partial Public Class frmFraAlbaran
                 If mFichaChange Then
                     MsgBox("Para Quitar el Albaran de su Factura antes debe Guardar los Datos.", , "")
                 Else
-                    Dim vNumFra As Integer = ValCDbl(txtNumFra.Text)
-                    If vNumFra > 0 Then
+                    Dim vNumAlb As Integer = ValCDbl(txtNumFra.Text)
+                    If vNumAlb > 0 Then
                         frmFraMensaje.lblMensaje.Text = "Quitando el Albaran de la Factura." & vbCrLf & vbCrLf & "¡Espere por favor!"
                         frmFraMensaje.Show()
-                        QuitFacturarAlbaran(vNumFra, False)
-                        AbrirAlbaran(vNumFra)
+                        QuitFacturarAlbaran(vNumAlb, False)
+                        AbrirAlbaran(vNumAlb)
                         frmFraMensaje.Close()
                     End If
                 End If
