@@ -730,7 +730,7 @@ Public Class frmFraCampañas
     Private Sub dgvDetalles_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvDetalles.CellEndEdit
         Dim iPos As Integer
         Dim nU, nP, nD, nI As Double
-        Dim nData As String
+        Dim sData As String
         Select Case dgvDetalles.Columns(e.ColumnIndex).Name
             Case "Concepto"
                 ' Typing a concept on a row with no family turns it into a free-text line: Prod_Id
@@ -770,8 +770,8 @@ Public Class frmFraCampañas
                 ' recomputed with the same rule as the product picker.
                 If Trim(dgvDetalles(e.ColumnIndex, e.RowIndex).Value) <> "" Then
                     nU = ValCDbl(dgvDetalles(e.ColumnIndex, e.RowIndex).Value)
-                    nData = nU.ToString("#,##0.00")
-                    dgvDetalles(e.ColumnIndex, e.RowIndex).Value = nData
+                    sData = nU.ToString("#,##0.00")
+                    dgvDetalles(e.ColumnIndex, e.RowIndex).Value = sData
                 End If
                 iPos = dgvDetalles.CurrentRow.Index
                 nU = ValCDbl(dgvDetalles("Unidades", iPos).Value)
