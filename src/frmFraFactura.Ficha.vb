@@ -460,17 +460,17 @@ Partial Public Class frmFraFactura
         End If
 
         Dim tipotxt As String = dgvDetalles.Columns(e.ColumnIndex).Name
-        Dim parametros As Boolean
+        Dim bNum As Boolean
         Dim strValor As String
 
         Select Case tipotxt
             Case "Unidades", "Precio", "Dto"
-                parametros = True
+                bNum = True
             Case Else
-                parametros = False
+                bNum = False
         End Select
 
-        If parametros Then
+        If bNum Then
             ' Quantity, price and discount only take input on lines that have a family that is not
             ' "TEXT"; blank or text-only lines have nothing to price.
             If dgvDetalles.Item("Fam", e.RowIndex).Value = "TEXT" Or Trim(dgvDetalles.Item("Fam", e.RowIndex).Value) = "" Then
@@ -492,12 +492,12 @@ Partial Public Class frmFraFactura
 
         Select Case tipotxt
             Case "Unidades", "Precio", "Dto"
-                parametros = True
+                bNum = True
             Case Else
-                parametros = False
+                bNum = False
         End Select
 
-        If parametros Then
+        If bNum Then
             If Trim(dgvDetalles.Item(e.ColumnIndex, e.RowIndex).Value) = "" Then
             Else
                 Dim dblValor As Double
