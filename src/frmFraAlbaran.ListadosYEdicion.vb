@@ -322,7 +322,7 @@ Partial Public Class frmFraAlbaran
 
         ' Every editable column must use a TextBox editor; any other editing control would make
         ' this cast throw.
-        Dim Text As TextBox = DirectCast(sender, TextBox)
+        Dim txtEditor As TextBox = DirectCast(sender, TextBox)
         Dim pos As Integer
         Dim vv As String
         'retroceso
@@ -336,9 +336,9 @@ Partial Public Class frmFraAlbaran
                     vv = "AaFfTt"
                     If vv.IndexOf(e.KeyChar) >= 0 Then     'no es preciso comprobar si es TEXT, No pasa nada si se introduce la A y se pone en blanco
                         If dgvDetalles("Fam", dgvDetalles.CurrentRow.Index).Value = "TEXT" Then
-                            Text.Text = e.KeyChar.ToString.ToUpper
+                            txtEditor.Text = e.KeyChar.ToString.ToUpper
                         Else
-                            Text.Text = "T"
+                            txtEditor.Text = "T"
                         End If
                     End If
                     ' - PISA LA TECLA Y CONFIRMA EL VALOR EN LA CELDA
@@ -346,16 +346,16 @@ Partial Public Class frmFraAlbaran
                     dgvDetalles.EndEdit()
                 Case "Concepto"
                     ' Typing stops at 50 characters; text already longer is kept.
-                    If Text.Text.Length >= 50 Then e.Handled = True
+                    If txtEditor.Text.Length >= 50 Then e.Handled = True
                 Case "Unidades", "Precio", "Dto", "Importe"
                     ' Space toggles the cell: text starting with "0" is cleared, and anything else
                     ' becomes "0". For example, "12,5" → "0" → "".
                     If e.KeyChar = Convert.ToChar(Keys.Space) Then
                         'blanquear o poner cero
-                        If Text.Text.StartsWith("0") Then
-                            Text.Text = ""
+                        If txtEditor.Text.StartsWith("0") Then
+                            txtEditor.Text = ""
                         Else
-                            Text.Text = "0"
+                            txtEditor.Text = "0"
                         End If
                         e.Handled = True
                         'salir
@@ -382,24 +382,24 @@ Partial Public Class frmFraAlbaran
                                     ' past it instead of adding a second.
                                     e.KeyChar = ","c
                                     'si ya hay una coma poner cursor despues de la coma
-                                    pos = Text.Text.IndexOf(e.KeyChar)
+                                    pos = txtEditor.Text.IndexOf(e.KeyChar)
                                     If pos >= 0 Then
-                                        Text.SelectionLength = 0    'deselecciona
-                                        Text.SelectionStart = pos + 1
+                                        txtEditor.SelectionLength = 0    'deselecciona
+                                        txtEditor.SelectionStart = pos + 1
                                         e.Handled = True
                                     End If
                                 End If
                             Case "-"
                                 If e.KeyChar = "-" Then
                                     'invierte el signo si es negativo
-                                    If Text.Text.StartsWith("-") Then
+                                    If txtEditor.Text.StartsWith("-") Then
                                         ' Minus toggles the sign wherever the caret is and moves
                                         ' the caret to the end, e.g. "12" → "-12" → "12".
-                                        Text.Text = Text.Text.Substring(1)
+                                        txtEditor.Text = txtEditor.Text.Substring(1)
                                     Else
-                                        Text.Text = "-" & Text.Text
+                                        txtEditor.Text = "-" & txtEditor.Text
                                     End If
-                                    Text.SelectionStart = Text.TextLength
+                                    txtEditor.SelectionStart = txtEditor.TextLength
                                     e.Handled = True
                                 End If
                             Case Else
@@ -408,11 +408,11 @@ Partial Public Class frmFraAlbaran
                                 'no se puede poner un digito si el texto empieza por menos y el cursor esta al principio de la cadena
                                 'no llegaria a entrar si se pusiera un signo menos
                                 '- 1    -12     -12,2
-                                If Text.SelectionLength = 0 Then 'no hay texto seleccionado
-                                    If Text.Text.StartsWith("-") Then
-                                        If Text.SelectionStart = 0 Then
+                                If txtEditor.SelectionLength = 0 Then 'no hay texto seleccionado
+                                    If txtEditor.Text.StartsWith("-") Then
+                                        If txtEditor.SelectionStart = 0 Then
                                             'texto empieza por - y selectionstart esta al principio
-                                            Text.SelectionStart = Text.TextLength
+                                            txtEditor.SelectionStart = txtEditor.TextLength
                                             e.Handled = True    'prevenir cambios
                                         End If
                                     End If
