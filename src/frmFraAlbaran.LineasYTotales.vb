@@ -56,29 +56,29 @@ Partial Public Class frmFraAlbaran
 
             Case "Mover Arriba"
                 If dgvDetalles.CurrentRow.Index > 0 Then
-                    Dim primeraFila As Integer = dgvDetalles.CurrentRow.Index
-                    Dim primeraColumna As Integer = dgvDetalles.CurrentCell.ColumnIndex
+                    Dim fila As Integer = dgvDetalles.CurrentRow.Index
+                    Dim columna As Integer = dgvDetalles.CurrentCell.ColumnIndex
                     Dim aux As Object
                     ' Every column is swapped, so the whole line moves with the cursor.
                     For i As Integer = 0 To dgvDetalles.Columns.Count - 1
-                        aux = dgvDetalles.Item(i, primeraFila).Value
-                        dgvDetalles.Item(i, primeraFila).Value = dgvDetalles.Item(i, primeraFila - 1).Value
-                        dgvDetalles.Item(i, primeraFila - 1).Value = aux
+                        aux = dgvDetalles.Item(i, fila).Value
+                        dgvDetalles.Item(i, fila).Value = dgvDetalles.Item(i, fila - 1).Value
+                        dgvDetalles.Item(i, fila - 1).Value = aux
                     Next
-                    dgvDetalles.CurrentCell = dgvDetalles(primeraColumna, primeraFila - 1)
+                    dgvDetalles.CurrentCell = dgvDetalles(columna, fila - 1)
                 End If
 
             Case "Mover Abajo"
                 If dgvDetalles.CurrentRow.Index < dgvDetalles.RowCount - 1 Then
-                    Dim primeraFila As Integer = dgvDetalles.CurrentRow.Index
-                    Dim primeraColumna As Integer = dgvDetalles.CurrentCell.ColumnIndex
+                    Dim fila As Integer = dgvDetalles.CurrentRow.Index
+                    Dim columna As Integer = dgvDetalles.CurrentCell.ColumnIndex
                     Dim aux As Object
                     For i As Integer = 0 To dgvDetalles.Columns.Count - 1
-                        aux = dgvDetalles.Item(i, primeraFila).Value
-                        dgvDetalles.Item(i, primeraFila).Value = dgvDetalles.Item(i, primeraFila + 1).Value
-                        dgvDetalles.Item(i, primeraFila + 1).Value = aux
+                        aux = dgvDetalles.Item(i, fila).Value
+                        dgvDetalles.Item(i, fila).Value = dgvDetalles.Item(i, fila + 1).Value
+                        dgvDetalles.Item(i, fila + 1).Value = aux
                     Next
-                    dgvDetalles.CurrentCell = dgvDetalles(primeraColumna, primeraFila + 1)
+                    dgvDetalles.CurrentCell = dgvDetalles(columna, fila + 1)
                 End If
 
             Case "Listado Productos"
