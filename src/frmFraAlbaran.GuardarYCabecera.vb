@@ -13,7 +13,7 @@ Partial Public Class frmFraAlbaran
         Dim mAlb As Long, mAlbNumero As Long, RegistrosAlb As Integer
         Dim nextFecha As Date, FecLimite As Date, cmd As OleDb.OleDbCommand
         Dim rowAlb As DataRow
-        Dim i As Integer, n As Integer, vRowsCount As Integer, regDetalles As Integer
+        Dim i As Integer, n As Integer, vRowsCount As Integer, vLineas As Integer
         Dim AlbIdAnt As Long = mregAlb.Alb_Id
 
         '.. Comprobar : que exista el albaran y el cliente
@@ -269,7 +269,7 @@ Partial Public Class frmFraAlbaran
             aDaDet.FillSchema(dts, SchemaType.Source, "Detalles")
             aDaDet.Fill(dts, "Detalles")
 
-            regDetalles = dgvDetalles.RowCount
+            vLineas = dgvDetalles.RowCount
 
             vRowsCount = dts.Tables("Detalles").Rows.Count
 
@@ -277,7 +277,7 @@ Partial Public Class frmFraAlbaran
             ' Existing detail rows are reused by position and extra grid lines are appended. Lines
             ' with an empty Concepto are skipped and take no LineaAlb number, so stored lines are
             ' always numbered 1..i with no gaps.
-            For n = 0 To regDetalles - 1
+            For n = 0 To vLineas - 1
 
                 If i <= vRowsCount - 1 Then
                     If dgvDetalles.Item("Concepto", n).Value <> "" Then
