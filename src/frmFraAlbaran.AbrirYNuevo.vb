@@ -128,7 +128,6 @@ Partial Public Class frmFraAlbaran
             dgvDetalles.RowCount = 0
             dgvDetalles.RowCount = ds.Tables("coDetalles").Rows.Count
             Dim i As Integer = -1
-            Debug.Print(ds.Tables("coDetalles").Rows.Count)
             For Each fila2 In ds.Tables("coDetalles").Rows
                 ' A line goes to the grid row given by its 1-based LineaAlb, not by its place in
                 ' the result. LineaAlb 7 among 3 lines grows the grid to 7 rows and leaves rows 4
