@@ -4,7 +4,7 @@ Partial Public Class frmFraFactura
     Private Sub dgvDetalles_CellEndEdit(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvDetalles.CellEndEdit
 
         Dim s As Integer
-        Dim importe As Double, dto As Double, pCoste As Double, Unidades As Double, nVal As Double
+        Dim importe As Double, dto As Double, precio As Double, Unidades As Double, nVal As Double
         Dim sVal As String
 
         Select Case dgvDetalles.Columns(e.ColumnIndex).Name
@@ -48,11 +48,11 @@ Partial Public Class frmFraFactura
                 End If
                 s = dgvDetalles.CurrentRow.Index
                 Unidades = ValCDbl(dgvDetalles("Unidades", s).Value)
-                pCoste = ValCDbl(dgvDetalles("Precio", s).Value)
+                precio = ValCDbl(dgvDetalles("Precio", s).Value)
                 dto = ValCDbl(dgvDetalles("Dto", s).Value)
                 ' The amount is passed through FormatNum twice: once before the discount and once
                 ' after it.
-                importe = Unidades * pCoste
+                importe = Unidades * precio
                 importe = FormatNum(importe, 2, True)
                 ' A discount of zero or less leaves the amount as it is. For example, 3 units at
                 ' 10.00 give 30.00, and a Dto of 15 makes it 30.00 - 4.50 = 25.50.
@@ -68,7 +68,7 @@ Partial Public Class frmFraFactura
     End Sub
 
     Private Sub dgvDetalles_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles dgvDetalles.KeyDown
-        Dim i As Integer, dto As Double, pCoste As Double, Unidades As Double, importe As Double
+        Dim i As Integer, dto As Double, precio As Double, Unidades As Double, importe As Double
 
         If e.KeyCode = Keys.F3 Then
 
@@ -128,9 +128,9 @@ Partial Public Class frmFraFactura
                             dgvDetalles("Iva", i).Value = regProd.Iva
                         End If
                         Unidades = ValCDbl(dgvDetalles("Unidades", i).Value)
-                        pCoste = ValCDbl(dgvDetalles("Precio", i).Value)
+                        precio = ValCDbl(dgvDetalles("Precio", i).Value)
                         dto = ValCDbl(dgvDetalles("Dto", i).Value)
-                        importe = Unidades * pCoste
+                        importe = Unidades * precio
                         importe = FormatNum(importe, 2, True)
                         If dto > 0 Then importe = importe - (importe * dto / 100)
                         importe = FormatNum(importe, 2, True)
