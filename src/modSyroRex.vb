@@ -941,7 +941,7 @@ Module modSyroRex
                 MsgBox("El Albaran no existe", MsgBoxStyle.OkOnly, "")
                 DA.Dispose()
                 If Not IsNothing(DS.Tables("Albaranes")) Then DS.Tables.Remove("Albaranes")
-                GoTo exising3
+                GoTo Salir
             End If
             DR = DS.Tables("Albaranes").Rows(0)
             With regAlb
@@ -992,7 +992,7 @@ Module modSyroRex
                     i.Dispose()
                     DA.Dispose()
                     If Not IsNothing(DS.Tables("Facturas")) Then DS.Tables.Remove("Facturas")
-                    GoTo exising3
+                    GoTo Salir
                 End If
                 DR = DS.Tables("Facturas").Rows(0)
                 With regFra
@@ -1008,7 +1008,7 @@ Module modSyroRex
                 ' A note can only join an invoice of the same customer.
                 If regFra.Cl_Id <> regAlb.Cl_Id Then
                     MsgBox("Error : El Cliente del Albaran y la Factura no coinciden", MsgBoxStyle.OkOnly, "")
-                    GoTo exising3
+                    GoTo Salir
                 End If
                 ' A later note date moves the invoice date forward only while it stays before the
                 ' next-numbered invoice, and is saved to the header. Otherwise the routine stops.
@@ -1031,7 +1031,7 @@ Module modSyroRex
                             strDato = "Error : Albaran " & numAlbaran & vbCr
                             strDato = strDato & "La fecha es posterior a la fecha de la factura siguiente." & vbCr
                             MsgBox(strDato, MsgBoxStyle.OkOnly, "")
-                            GoTo exising3
+                            GoTo Salir
                         End If
                     End If
                     DAd.Dispose()
@@ -1110,7 +1110,7 @@ Module modSyroRex
                             strDato = strDato & "La fecha es posterior a la fecha de la siguiente factura." & vbCr
                             MsgBox(strDato, MsgBoxStyle.OkOnly, "")
                             DS.Tables.Clear()
-                            GoTo exising3
+                            GoTo Salir
                         End If
 
                     Catch ex As Exception
@@ -1166,7 +1166,7 @@ Module modSyroRex
                     DR = Nothing
                     If regFra.Cl_Id <> regAlb.Cl_Id Then
                         MsgBox("Error : El Cliente del Albaran y la Factura no coinciden", MsgBoxStyle.OkOnly, "")
-                        GoTo exising3
+                        GoTo Salir
                     End If
                     ' On an existing invoice, a later note date is accepted only if it is not
                     ' after the next invoice's earliest date. It is then saved to the header. With
@@ -1184,7 +1184,7 @@ Module modSyroRex
                                 strDato = strDato & "La fecha es posterior a la fecha de la siguiente factura." & vbCr
                                 MsgBox(strDato, MsgBoxStyle.OkOnly, "")
                                 DS.Tables.Clear()
-                                GoTo exising3
+                                GoTo Salir
                             End If
 
                         Catch ex As Exception
@@ -1733,7 +1733,7 @@ Module modSyroRex
             End If
 ' Every GoTo lands here. Any exception is shown and ends the routine, and the connection is then
 ' closed below.
-exising3:
+Salir:
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
@@ -1787,7 +1787,7 @@ exising3:
                 MsgBox("El Albaran no existe", MsgBoxStyle.OkOnly, "")
                 DA.Dispose()
                 If Not IsNothing(DS.Tables("Albaranes")) Then DS.Tables.Remove("Albaranes")
-                GoTo exising1
+                GoTo Salir
             End If
             DR = DS.Tables("Albaranes").Rows(0)
             With regAlb
@@ -1815,7 +1815,7 @@ exising3:
                 MsgBox(msgInf, MsgBoxStyle.OkOnly, "")
                 ' Setting the ByRef argument to 0 tells the caller nothing was unbilled.
                 numAlbaran = 0
-                GoTo exising1
+                GoTo Salir
             End If
             'Desfacturamos el albaran
             strConcep = "Albaran " & regAlb.numero & " de " & regAlb.fecha
@@ -2101,7 +2101,7 @@ exising3:
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
-exising1:
+Salir:
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
 
         Try
@@ -2146,7 +2146,7 @@ exising1:
             If DS.Tables("Albaranes").Rows.Count = 0 Then
                 DA.Dispose()
                 If Not IsNothing(DS.Tables("Albaranes")) Then DS.Tables.Remove("Albaranes")
-                GoTo exising2
+                GoTo Salir
             End If
             With regAlb
                 .Alb_Id = ValCDbl(DS.Tables("Albaranes").Rows(0)("Alb_Id"))
@@ -2180,7 +2180,7 @@ exising1:
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
-exising2:
+Salir:
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
 
         Try
@@ -2226,7 +2226,7 @@ exising2:
             If DS.Tables("Facturas").Rows.Count = 0 Then
                 DA.Dispose()
                 If Not IsNothing(DS.Tables("Facturas")) Then DS.Tables.Remove("Facturas")
-                GoTo exising2
+                GoTo Salir
             End If
             With regFra
                 .Fra_Id = ValCDbl(DS.Tables("Facturas").Rows(0)("Fra_Id"))
@@ -2282,7 +2282,7 @@ exising2:
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
-exising2:
+Salir:
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
 
         Try
@@ -2329,7 +2329,7 @@ exising2:
             If DS.Tables("Facturas").Rows.Count = 0 Then
                 DAFra.Dispose()
                 If Not IsNothing(DS.Tables("Facturas")) Then DS.Tables.Remove("Facturas")
-                GoTo exising2
+                GoTo Salir
             End If
             With regFra
                 .Fra_Id = ValCDbl(DS.Tables("Facturas").Rows(0)("Fra_Id"))
@@ -2394,7 +2394,7 @@ exising2:
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "")
         End Try
-exising2:
+Salir:
 
         If ConexionConBD.State = ConnectionState.Open Then ConexionConBD.Close()
 
