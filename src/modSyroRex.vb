@@ -906,7 +906,7 @@ Module modSyroRex
                                      ByVal modifVtos As Boolean,
                                       ByVal insertObs As Boolean)
         Dim DS As DataSet           ' Objeto DataSet
-        Dim i, CB As OleDbCommandBuilder
+        Dim cmdBuilder, CB As OleDbCommandBuilder
         Dim d As OleDbCommand
         Dim DA, DAd, DACDFra, DAFP, DAR As OleDbDataAdapter   ' Objeto Adaptador
         Dim DR As DataRow
@@ -976,10 +976,10 @@ Module modSyroRex
             If numfra > 0 Then
                 strDato = "SELECT * FROM Facturas WHERE Numero = " & numfra
                 DA = New OleDbDataAdapter(strDato, ConexionConBD)
-                i = New OleDbCommandBuilder(DA)
-                DA.UpdateCommand = i.GetUpdateCommand
-                DA.InsertCommand = i.GetInsertCommand
-                DA.DeleteCommand = i.GetDeleteCommand
+                cmdBuilder = New OleDbCommandBuilder(DA)
+                DA.UpdateCommand = cmdBuilder.GetUpdateCommand
+                DA.InsertCommand = cmdBuilder.GetInsertCommand
+                DA.DeleteCommand = cmdBuilder.GetDeleteCommand
                 DA.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 DA.FillSchema(DS, SchemaType.Source, "Facturas")
                 DA.Fill(DS, "Facturas")
@@ -989,7 +989,7 @@ Module modSyroRex
                     strDato = strDato & " está facturado a la factura " & numfra & vbCr
                     strDato = strDato & "Error : La Factura no se encuentra."
                     MsgBox(strDato, MsgBoxStyle.OkOnly, "")
-                    i.Dispose()
+                    cmdBuilder.Dispose()
                     DA.Dispose()
                     If Not IsNothing(DS.Tables("Facturas")) Then DS.Tables.Remove("Facturas")
                     GoTo Salir
@@ -1040,7 +1040,7 @@ Module modSyroRex
                 End If
                 Try
                     ' se limpia el DataSet, se destruye el Adaptador
-                    i.Dispose()
+                    cmdBuilder.Dispose()
                     DA.Dispose()
                     If Not IsNothing(DS.Tables("Facturas")) Then DS.Tables.Remove("Facturas")
                     If Not IsNothing(DS.Tables("Fecha")) Then DS.Tables.Remove("Fecha")
@@ -1053,10 +1053,10 @@ Module modSyroRex
             If numfra = 0 And numFactura > 0 Then
                 strDato = "SELECT * FROM Facturas WHERE Numero = " & numFactura
                 DA = New OleDbDataAdapter(strDato, ConexionConBD)
-                i = New OleDbCommandBuilder(DA)
-                DA.UpdateCommand = i.GetUpdateCommand
-                DA.InsertCommand = i.GetInsertCommand
-                DA.DeleteCommand = i.GetDeleteCommand
+                cmdBuilder = New OleDbCommandBuilder(DA)
+                DA.UpdateCommand = cmdBuilder.GetUpdateCommand
+                DA.InsertCommand = cmdBuilder.GetInsertCommand
+                DA.DeleteCommand = cmdBuilder.GetDeleteCommand
                 DA.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 DA.FillSchema(DS, SchemaType.Source, "Facturas")
                 DA.Fill(DS, "Facturas")
@@ -1197,7 +1197,7 @@ Module modSyroRex
                 End If
                 Try
                     ' se limpia el DataSet, se destruye el Adaptador 
-                    i.Dispose()
+                    cmdBuilder.Dispose()
                     DA.Dispose()
                     DS.Tables.Clear()
                 Catch ex As Exception
@@ -1260,10 +1260,10 @@ Module modSyroRex
                 strSQL = "SELECT * FROM Facturas" _
                          & " WHERE Fra_Id = 0"
                 DA = New OleDbDataAdapter(strSQL, ConexionConBD)
-                i = New OleDbCommandBuilder(DA)
-                DA.UpdateCommand = i.GetUpdateCommand
-                DA.InsertCommand = i.GetInsertCommand
-                DA.DeleteCommand = i.GetDeleteCommand
+                cmdBuilder = New OleDbCommandBuilder(DA)
+                DA.UpdateCommand = cmdBuilder.GetUpdateCommand
+                DA.InsertCommand = cmdBuilder.GetInsertCommand
+                DA.DeleteCommand = cmdBuilder.GetDeleteCommand
                 DA.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 DA.FillSchema(DS, SchemaType.Source, "Facturas")
                 DA.Fill(DS, "Facturas")
@@ -1290,7 +1290,7 @@ Module modSyroRex
                 NuevaFra = True
                 Try
                     ' se limpia el DataSet, se destruye el Adaptador 
-                    i.Dispose()
+                    cmdBuilder.Dispose()
                     DA.Dispose()
                     If Not IsNothing(DS.Tables("Facturas")) Then DS.Tables.Remove("Facturas")
                 Catch ex As Exception
@@ -1319,10 +1319,10 @@ Module modSyroRex
                 strSQL = "SELECT * FROM Detalles" _
                          & " WHERE Alb_Id = " & regAlb.Alb_Id
                 DAd = New OleDbDataAdapter(strSQL, ConexionConBD)
-                i = New OleDbCommandBuilder(DAd)
-                DAd.UpdateCommand = i.GetUpdateCommand
-                DAd.InsertCommand = i.GetInsertCommand
-                DAd.DeleteCommand = i.GetDeleteCommand
+                cmdBuilder = New OleDbCommandBuilder(DAd)
+                DAd.UpdateCommand = cmdBuilder.GetUpdateCommand
+                DAd.InsertCommand = cmdBuilder.GetInsertCommand
+                DAd.DeleteCommand = cmdBuilder.GetDeleteCommand
                 DAd.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 DAd.FillSchema(DS, SchemaType.Source, "Detalles")
                 DAd.Fill(DS, "Detalles")
@@ -1343,7 +1343,7 @@ Module modSyroRex
                 DAd.Update(DS, "Detalles")
                 Try
                     DR = Nothing
-                    i.Dispose()
+                    cmdBuilder.Dispose()
                     DAd.Dispose()
                     If Not IsNothing(DS.Tables("Detalles")) Then DS.Tables.Remove("Detalles")
                 Catch ex As Exception
@@ -1368,10 +1368,10 @@ Module modSyroRex
                     strSQL = "SELECT * FROM Detalles" _
                              & " WHERE Fra_Id = " & regFra.Fra_Id
                     DAd = New OleDbDataAdapter(strSQL, ConexionConBD)
-                    i = New OleDbCommandBuilder(DAd)
-                    DAd.UpdateCommand = i.GetUpdateCommand
-                    DAd.InsertCommand = i.GetInsertCommand
-                    DAd.DeleteCommand = i.GetDeleteCommand
+                    cmdBuilder = New OleDbCommandBuilder(DAd)
+                    DAd.UpdateCommand = cmdBuilder.GetUpdateCommand
+                    DAd.InsertCommand = cmdBuilder.GetInsertCommand
+                    DAd.DeleteCommand = cmdBuilder.GetDeleteCommand
                     DAd.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     DAd.FillSchema(DS, SchemaType.Source, "Detalles")
                     DAd.Fill(DS, "Detalles")
@@ -1495,10 +1495,10 @@ Module modSyroRex
                      & " AND Alb_Id IS Null" _
                      & " ORDER BY Detalles.LineaFra"
             DAd = New OleDbDataAdapter(strSQL, ConexionConBD)
-            i = New OleDbCommandBuilder(DAd)
-            DAd.UpdateCommand = i.GetUpdateCommand
-            DAd.InsertCommand = i.GetInsertCommand
-            DAd.DeleteCommand = i.GetDeleteCommand
+            cmdBuilder = New OleDbCommandBuilder(DAd)
+            DAd.UpdateCommand = cmdBuilder.GetUpdateCommand
+            DAd.InsertCommand = cmdBuilder.GetInsertCommand
+            DAd.DeleteCommand = cmdBuilder.GetDeleteCommand
             DAd.MissingSchemaAction = MissingSchemaAction.AddWithKey
             DAd.FillSchema(DS, SchemaType.Source, "Detalles")
             DAd.Fill(DS, "Detalles")
@@ -1510,7 +1510,7 @@ Module modSyroRex
                 DAd.Update(DS, "Detalles")
             End If
             Try
-                i.Dispose()
+                cmdBuilder.Dispose()
                 DAd.Dispose()
                 If Not IsNothing(DS.Tables("Detalles")) Then DS.Tables.Remove("Detalles")
             Catch ex As Exception
@@ -1584,10 +1584,10 @@ Module modSyroRex
             strSQL = "SELECT * FROM Facturas" _
                          & " WHERE Fra_Id = " & regFra.Fra_Id
             DA = New OleDbDataAdapter(strSQL, ConexionConBD)
-            i = New OleDbCommandBuilder(DA)
-            DA.UpdateCommand = i.GetUpdateCommand
-            DA.InsertCommand = i.GetInsertCommand
-            DA.DeleteCommand = i.GetDeleteCommand
+            cmdBuilder = New OleDbCommandBuilder(DA)
+            DA.UpdateCommand = cmdBuilder.GetUpdateCommand
+            DA.InsertCommand = cmdBuilder.GetInsertCommand
+            DA.DeleteCommand = cmdBuilder.GetDeleteCommand
             DA.MissingSchemaAction = MissingSchemaAction.AddWithKey
             DA.FillSchema(DS, SchemaType.Source, "Facturas")
             DA.Fill(DS, "Facturas")
@@ -1600,7 +1600,7 @@ Module modSyroRex
             DA.Update(DS, "Facturas")
             Try
                 DR = Nothing
-                i.Dispose()
+                cmdBuilder.Dispose()
                 DA.Dispose()
                 If Not IsNothing(DS.Tables("Facturas")) Then DS.Tables.Remove("Facturas")
             Catch ex As Exception
@@ -1755,7 +1755,7 @@ Salir:
     ''' </summary>
     Public Sub QuitFacturarAlbaran(ByRef numAlbaran As Long, ByVal modifVtos As Boolean)
         Dim DS As DataSet           ' Objeto DataSet
-        Dim i, CB As OleDbCommandBuilder
+        Dim cmdBuilder, CB As OleDbCommandBuilder
         Dim d As OleDbCommand
         Dim linea As Integer
         Dim DA, DAd, DAFP, DAR As OleDbDataAdapter   ' Objeto Adaptador
@@ -1831,10 +1831,10 @@ Salir:
             strDato = "SELECT * FROM Detalles WHERE Alb_Id = " & regAlb.Alb_Id
             strDato = strDato & " ORDER BY LineaAlb"
             DAd = New OleDbDataAdapter(strDato, ConexionConBD)
-            i = New OleDbCommandBuilder(DAd)
-            DAd.UpdateCommand = i.GetUpdateCommand
-            DAd.InsertCommand = i.GetInsertCommand
-            DAd.DeleteCommand = i.GetDeleteCommand
+            cmdBuilder = New OleDbCommandBuilder(DAd)
+            DAd.UpdateCommand = cmdBuilder.GetUpdateCommand
+            DAd.InsertCommand = cmdBuilder.GetInsertCommand
+            DAd.DeleteCommand = cmdBuilder.GetDeleteCommand
             DAd.MissingSchemaAction = MissingSchemaAction.AddWithKey
             DAd.FillSchema(DS, SchemaType.Source, "Detalles")
             DAd.Fill(DS, "Detalles")
@@ -1847,7 +1847,7 @@ Salir:
             Next DR
             DAd.Update(DS, "Detalles")
             Try
-                i.Dispose()
+                cmdBuilder.Dispose()
                 DAd.Dispose()
                 If Not IsNothing(DS.Tables("Detalles")) Then DS.Tables.Remove("Detalles")
 
@@ -1967,10 +1967,10 @@ Salir:
             'Grabamos la factura
             strDato = "SELECT * FROM Facturas WHERE Fra_Id = " & regFra.Fra_Id
             DA = New OleDbDataAdapter(strDato, ConexionConBD)
-            i = New OleDbCommandBuilder(DA)
-            DA.UpdateCommand = i.GetUpdateCommand
-            DA.InsertCommand = i.GetInsertCommand
-            DA.DeleteCommand = i.GetDeleteCommand
+            cmdBuilder = New OleDbCommandBuilder(DA)
+            DA.UpdateCommand = cmdBuilder.GetUpdateCommand
+            DA.InsertCommand = cmdBuilder.GetInsertCommand
+            DA.DeleteCommand = cmdBuilder.GetDeleteCommand
             DA.MissingSchemaAction = MissingSchemaAction.AddWithKey
             DA.FillSchema(DS, SchemaType.Source, "Facturas")
             DA.Fill(DS, "Facturas")
@@ -1982,7 +1982,7 @@ Salir:
             DA.Update(DS, "Facturas")
             Try
                 DR = Nothing
-                i.Dispose()
+                cmdBuilder.Dispose()
                 DA.Dispose()
                 If Not IsNothing(DS.Tables("Facturas")) Then DS.Tables.Remove("Facturas")
             Catch ex As Exception
@@ -2301,7 +2301,7 @@ Salir:
     Public Sub EliminarFacturaAlbaranes(ByVal numFactura As Long, ByVal numIdFra As Long, ByVal delVtos As Boolean)
         Dim DS As DataSet           ' Objeto DataSet
         Dim DA, DAFra As OleDbDataAdapter   ' Objeto Adaptador
-        Dim i As OleDbCommandBuilder
+        Dim cmdBuilder As OleDbCommandBuilder
         Dim DC As OleDbCommand
         Dim DR As DataRow
         Dim regFra As datFra
@@ -2346,10 +2346,10 @@ Salir:
             strSQL = "SELECT * FROM Albaranes" _
                      & " WHERE FraNum = " & numdfra
             DA = New OleDbDataAdapter(strSQL, ConexionConBD)
-            i = New OleDbCommandBuilder(DA)
-            DA.UpdateCommand = i.GetUpdateCommand
-            DA.InsertCommand = i.GetInsertCommand
-            DA.DeleteCommand = i.GetDeleteCommand
+            cmdBuilder = New OleDbCommandBuilder(DA)
+            DA.UpdateCommand = cmdBuilder.GetUpdateCommand
+            DA.InsertCommand = cmdBuilder.GetInsertCommand
+            DA.DeleteCommand = cmdBuilder.GetDeleteCommand
             DA.MissingSchemaAction = MissingSchemaAction.AddWithKey
             DA.FillSchema(DS, SchemaType.Source, "Albaranes")
             DA.Fill(DS, "Albaranes")
