@@ -910,7 +910,7 @@ Module modSyroRex
         Dim d As OleDbCommand
         Dim DA, DAd, DACDFra, DAFP, DAR As OleDbDataAdapter   ' Objeto Adaptador
         Dim DR As DataRow
-        Dim numalb, numfra As Long
+        Dim numUltFra, numfra As Long
         Dim regAlb As datAlb
         Dim regFra As datFra
         Dim totbase, totcuota, totimporte As Double
@@ -1213,20 +1213,19 @@ Module modSyroRex
                 Cont = ValCDbl(d.ExecuteScalar())
                 If Cont > 0 Then
                     d.CommandText = "SELECT Max(Numero) AS MaxNumero FROM Facturas"
-                    numalb = d.ExecuteScalar()
+                    numUltFra = d.ExecuteScalar()
                     d.CommandText = "SELECT Max(Fecha) AS MaxFecha FROM Facturas"
                     fechaAux = d.ExecuteScalar()
                     d.Dispose()
                 Else
-                    numalb = 0
+                    numUltFra = 0
                     ' With no invoices the floor date is the first of January of the current year.
                     ' Day and month are both 01, so the parse does not depend on the culture's
                     ' date order.
                     fechaAux = CDate("01/01/" & Now.Year.ToString)
                 End If
-                ' numalb holds the highest invoice number here, not a note number; the new invoice
-                ' takes the next one.
-                numfra = numalb + 1
+                ' The new invoice takes the number after the highest one.
+                numfra = numUltFra + 1
                 ' Whatever tipoFecha asks for, a new invoice is never dated before the latest
                 ' existing invoice. Example: a note dated the 10th with the latest invoice on the
                 ' 15th gives the 15th.
