@@ -1149,9 +1149,8 @@ Module modSyroRex
                     strSQL = "SELECT Fra_Id FROM Facturas" _
                                 & " WHERE Numero = " & numfra
                     d = New OleDbCommand(strSQL, ConexionConBD)
-                    Cont = d.ExecuteScalar()
+                    regFra.Fra_Id = d.ExecuteScalar()
                     d.Dispose()
-                    regFra.Fra_Id = Cont
                     NuevaFra = True
                 Else
                     numfra = numFactura
@@ -1283,9 +1282,8 @@ Module modSyroRex
                 strSQL = "SELECT Fra_Id FROM Facturas" _
                          & " WHERE Numero = " & numfra
                 d = New OleDbCommand(strSQL, ConexionConBD)
-                Cont = d.ExecuteScalar()
+                regFra.Fra_Id = d.ExecuteScalar()
                 d.Dispose()
-                regFra.Fra_Id = Cont
                 NuevaFra = True
                 Try
                     ' se limpia el DataSet, se destruye el Adaptador 
