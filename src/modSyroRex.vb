@@ -1775,8 +1775,8 @@ Salir:
 
             ' Abrimos Albaran
             If ConexionConBD.State = ConnectionState.Closed Then ConexionConBD.Open()
-            msgInf = "SELECT * FROM Albaranes WHERE Numero = " & numAlbaran
-            DA = New OleDbDataAdapter(msgInf, ConexionConBD)
+            strDato = "SELECT * FROM Albaranes WHERE Numero = " & numAlbaran
+            DA = New OleDbDataAdapter(strDato, ConexionConBD)
             DA.MissingSchemaAction = MissingSchemaAction.AddWithKey
             DA.FillSchema(DS, SchemaType.Source, "Albaranes")
             DA.Fill(DS, "Albaranes")
