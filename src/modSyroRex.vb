@@ -1872,14 +1872,12 @@ Salir:
             DAd.FillSchema(DS, SchemaType.Source, "Albaranes")
             DAd.Fill(DS, "Albaranes")
             If DS.Tables("Albaranes").Rows.Count > 0 Then
-                linea = ValCDbl(DS.Tables("Albaranes").Rows(0)("Numero"))
+                numalb = ValCDbl(DS.Tables("Albaranes").Rows(0)("Numero"))
                 ' The call below closes the shared connection when it finishes, so it is opened
                 ' again for the totals below.
-                numalb = linea
                 'se actualiza la factura del mismo albaran
                 FacturarAlbaran(numalb, regAlb.FraNum, CType(0, FechaFra), Now.Date, False, False, modifVtos, False)
                 If ConexionConBD.State = ConnectionState.Closed Then ConexionConBD.Open()
-                linea = numalb
             End If
             Try
                 DAd.Dispose()
