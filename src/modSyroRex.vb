@@ -1876,7 +1876,7 @@ Salir:
                 ' The call below closes the shared connection when it finishes, so it is opened
                 ' again for the totals below.
                 'se actualiza la factura del mismo albaran
-                FacturarAlbaran(numalb, regAlb.FraNum, CType(0, FechaFra), Now.Date, False, False, modifVtos, False)
+                FacturarAlbaran(numalb, regAlb.FraNum, FechaFra.FechaAlbaran, Now.Date, False, False, modifVtos, False)
                 If ConexionConBD.State = ConnectionState.Closed Then ConexionConBD.Open()
             End If
             Try
