@@ -118,5 +118,4 @@ Public Enum FechaFra
     FechaAlbaran = 0
     FechaIntro = 1
     FechaUltimaFactura = 2
-    FecAlb = FechaAlbaran
 End Enum

@@ -250,7 +250,7 @@ Partial Public Class frmFraAlbaran
                     Dim vNumAlb As Integer = ValCDbl(txtNumFra.Text)
                     If vNumAlb > 0 Then
                         Dim pNumAlb As Long = vNumAlb, pAlb_Id As Long = 0
-                        FacturarAlbaran(pNumAlb, pAlb_Id, FechaFra.FecAlb, Now.Date, False, False, True, True)
+                        FacturarAlbaran(pNumAlb, pAlb_Id, FechaFra.FechaAlbaran, Now.Date, False, False, True, True)
                         ' The note reopened is whatever number pNumAlb holds after the call.
                         vNumAlb = pNumAlb
                         AbrirAlbaran(vNumAlb)
