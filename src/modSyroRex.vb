@@ -2118,7 +2118,7 @@ Salir:
         Dim DA As OleDbDataAdapter   ' Objeto Adaptador
         Dim DC As OleDbCommand
         Dim regAlb As datAlb
-        Dim numAlb As Long
+        Dim numFra As Long
         Dim Cont As Integer
         Dim strSQL As String
 
@@ -2146,7 +2146,7 @@ Salir:
             With regAlb
                 .Alb_Id = ValCDbl(DS.Tables("Albaranes").Rows(0)("Alb_Id"))
                 numAlbaran = ValCDbl(DS.Tables("Albaranes").Rows(0)("Numero"))
-                numAlb = ValCDbl(DS.Tables("Albaranes").Rows(0)("FraNum"))
+                numFra = ValCDbl(DS.Tables("Albaranes").Rows(0)("FraNum"))
             End With
 
             'Eliminamos el albaran de la factura
@@ -2155,7 +2155,7 @@ Salir:
                 If Not IsNothing(DS.Tables("Albaranes")) Then DS.Tables.Remove("Albaranes")
             Catch ex As Exception
             End Try
-            If numAlb > 0 Then
+            If numFra > 0 Then
                 QuitFacturarAlbaran(numAlbaran, True)
             End If
             ' QuitFacturarAlbaran closes the shared connection, so it is reopened before the
