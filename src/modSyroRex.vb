@@ -275,7 +275,7 @@ Module modSyroRex
     ''' </summary>
     Public Function NumberToString(ByVal number As Double, ByVal masculino As Boolean) As String
         Dim linea, masc, fem As String
-        Dim posic, j, t, size, z, y As Integer
+        Dim j, t, z As Integer
         Dim valor As String
 
         If number = 0 Then Return ("Cero")
@@ -2119,7 +2119,6 @@ Salir:
         Dim DC As OleDbCommand
         Dim regAlb As datAlb
         Dim numFra As Long
-        Dim Cont As Integer
         Dim strSQL As String
 
         Try
@@ -2198,7 +2197,6 @@ Salir:
         Dim DR As DataRow
         Dim regAlb As datAlb
         Dim regFra As datFra
-        Dim Cont As Integer
         Dim strSQL As String
 
         Try
@@ -2301,7 +2299,6 @@ Salir:
         Dim DR As DataRow
         Dim regFra As datFra
         Dim numdfra As Long
-        Dim Cont As Integer
         Dim strSQL As String
 
         Try
