@@ -917,7 +917,7 @@ Module modSyroRex
         Dim Cont As Integer
         Dim fechaAux As Date
         Dim baseimp, cuotaiva, cuotarec, importe As Double
-        Dim iniIVA As Integer
+        Dim idIva As Integer
         Dim regFP As datFP
         Dim lineafra As Integer
         Dim Encontrado, NuevaFra As Boolean
@@ -1543,10 +1543,10 @@ Module modSyroRex
                     baseimp = FormatNum(baseimp, 2, True)
                     ' A line whose Iva_Id is 0 or not in LIva has no VAT.
                     cuotaiva = 0
-                    iniIVA = DR("Iva_Id")
-                    If iniIVA > 0 Then
+                    idIva = DR("Iva_Id")
+                    If idIva > 0 Then
                         For Cont = 0 To UBound(LIva)
-                            If iniIVA = LIva(Cont).Iva_Id Then
+                            If idIva = LIva(Cont).Iva_Id Then
                                 cuotaiva = baseimp * LIva(Cont).Iva / 100
                                 cuotaiva = FormatNum(cuotaiva, 2, True)
                                 LIva(Cont).base += baseimp
@@ -1763,7 +1763,7 @@ Salir:
         Dim Cont As Integer
         Dim Fecha As Date
         Dim baseimp, cuotaiva, cuotarec, importe As Double
-        Dim iniIVA As Integer
+        Dim idIva As Integer
         Dim regFP As datFP
         Dim strDato, msgInf, strConcep As String
         Dim dblBase, dblCuota, dblImporte As Double
@@ -1930,10 +1930,10 @@ Salir:
                 If baseimp <> 0 Then
                     baseimp = FormatNum(baseimp, 2, True)
                     cuotaiva = 0
-                    iniIVA = DR("Iva_Id")
-                    If iniIVA > 0 Then
+                    idIva = DR("Iva_Id")
+                    If idIva > 0 Then
                         For Cont = 0 To UBound(LIva)
-                            If iniIVA = LIva(Cont).Iva_Id Then
+                            If idIva = LIva(Cont).Iva_Id Then
                                 cuotaiva = baseimp * LIva(Cont).Iva / 100
                                 cuotaiva = FormatNum(cuotaiva, 2, True)
                                 LIva(Cont).base += baseimp
