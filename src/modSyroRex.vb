@@ -162,16 +162,16 @@ Module modSyroRex
     ''' never changed.
     ''' </summary>
     Public Function ValCDate(ByRef valor As String, ByVal tipo As String, ByVal DatError As Object) As String
-        Dim dblDato As Integer
+        Dim Longi As Integer
         Dim fechadato As Date
         Dim retDato As String = CType(DatError, String)
         Dim strDato As String
         Try
             strDato = valor
-            dblDato = strDato.Length
-            If dblDato = 4 Then
+            Longi = strDato.Length
+            If Longi = 4 Then
                 strDato = strDato.Insert(2, "/") & "/" & Now.Year
-            ElseIf dblDato = 6 Then
+            ElseIf Longi = 6 Then
                 strDato = strDato.Insert(2, "/")
                 strDato = strDato.Insert(5, "/")
             End If
