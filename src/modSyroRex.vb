@@ -225,7 +225,6 @@ Module modSyroRex
     ''' </summary>
     Public Function ValField(ByVal varDato As Object, ByVal varTipo As String, ByVal varLong As Integer, ByVal DatError As Object) As Object
         Dim retDato As Object = DatError
-        Dim strTipo As String
 
         Try
             If IsNothing(varDato) Then
@@ -241,8 +240,7 @@ Module modSyroRex
             Return retDato
         End Try
 
-        strTipo = varTipo
-        Select Case strTipo
+        Select Case varTipo
             Case "Text"
                 If varDato = "" Then
                     retDato = DatError
