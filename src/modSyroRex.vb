@@ -61,7 +61,7 @@ Module modSyroRex
             Coma5 = 0
         End If
         Deci = 10 ^ intDec
-        Numero = Fix(dblNumero * Deci * 1 + Coma5) / Deci
+        Numero = Fix(dblNumero * Deci + Coma5) / Deci
         Return Numero
     End Function
 
@@ -139,11 +139,11 @@ Module modSyroRex
                 Longi = varDato.Length
                 ceros = ""
                 If Resto = -1 Then
-                    Valor = CInt(varLong) - CInt(Longi)
+                    Valor = varLong - Longi
                     strCodigo = varDato.PadRight(9, "0")
                 Else
                     Longi -= 1
-                    Valor = CInt(varLong) - CInt(Longi)
+                    Valor = varLong - Longi
                     ceros = ceros.PadRight(Valor, "0")
                     strCodigo = varDato.Substring(0, Resto) & ceros & varDato.Substring(Resto + 1)
                 End If
