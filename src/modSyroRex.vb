@@ -958,8 +958,8 @@ Module modSyroRex
             Encontrado = True
             ' A note whose FraNum is above 0 is already billed. Its own invoice is used whatever
             ' numFactura says, and no second heading is added.
-            If ValCDbl(regAlb.FraNum) > 0 Then
-                numfra = ValCDbl(regAlb.FraNum)
+            If regAlb.FraNum > 0 Then
+                numfra = regAlb.FraNum
                 Encontrado = False
             End If
 
@@ -1104,7 +1104,7 @@ Module modSyroRex
                         ' empty catch skips the check, so any date passes.
                         fechaAux = d.ExecuteScalar()
                         If regFra.fecha > fechaAux Then
-                            strDato = "Error : Albaran " & ValCDbl(numAlbaran) & vbCr
+                            strDato = "Error : Albaran " & numAlbaran & vbCr
                             strDato = strDato & "La fecha es posterior a la fecha de la siguiente factura." & vbCr
                             MsgBox(strDato, MsgBoxStyle.OkOnly, "")
                             DS.Tables.Clear()
@@ -1177,7 +1177,7 @@ Module modSyroRex
                             If regAlb.fecha <= fechaAux Then
                                 regFra.fecha = regAlb.fecha
                             Else
-                                strDato = "Error : Albaran " & ValCDbl(numAlbaran) & vbCr
+                                strDato = "Error : Albaran " & numAlbaran & vbCr
                                 strDato = strDato & "La fecha es posterior a la fecha de la siguiente factura." & vbCr
                                 MsgBox(strDato, MsgBoxStyle.OkOnly, "")
                                 DS.Tables.Clear()
