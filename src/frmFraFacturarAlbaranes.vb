@@ -342,13 +342,13 @@ Public Class frmFraFacturarAlbaranes
             For Each Fila In dsBase.Tables("Albaranes").Rows
                 If Fila("Sel") = True Then
                     ' FacturarAlbaran receives the note's Numero column, not Alb_Id.
-                    Dim anAlbId As Long = Fila("Numero")
+                    Dim anNumAlb As Long = Fila("Numero")
                     Dim anClIdPri As Long = Fila("Cl_Id")
                     Dim anFPId_Primer As Long = Fila("FP_Id")
                     If anClId = 0 Then anClId = anClIdPri
                     If (anClIdPri = anClId And Me.chkAgruparClientes.Checked) Or Me.chkAgruparClientes.Checked = False Then
                         'Facturar Albaranes
-                        modSyroRex.FacturarAlbaran(anAlbId, NumFra, Me.cmbTipoFecha.SelectedIndex, Me.txtFechaFra.Text, False, Me.chkInsCampañas.Checked, True, True)
+                        modSyroRex.FacturarAlbaran(anNumAlb, NumFra, Me.cmbTipoFecha.SelectedIndex, Me.txtFechaFra.Text, False, Me.chkInsCampañas.Checked, True, True)
                         Fila("Sel") = False
                         Pendiente = True
                         anClId = anClIdPri
