@@ -198,8 +198,8 @@ Partial Public Class frmFraEmiAlb
         If e.KeyChar = Convert.ToChar(Keys.Back) Then
         ElseIf e.KeyChar = Convert.ToChar(Keys.Enter) Then
             Me.txtFechaIni.SelectionLength = 0
-            Me.txtFechaIni.Text = ValCDate(Me.txtFechaIni.Text, "e", CDate(Now.Date))
-            Me.FechaInicio = ValCDate(Me.txtFechaIni.Text, "i", CDate(Now.Date))
+            Me.txtFechaIni.Text = ValCDate(Me.txtFechaIni.Text, "e", Now.Date)
+            Me.FechaInicio = ValCDate(Me.txtFechaIni.Text, "i", Now.Date)
             e.Handled = True
         Else
             Dim ValidKeys As String = "1234567890/" ' Teclas validas 
@@ -212,8 +212,8 @@ Partial Public Class frmFraEmiAlb
     ''' </summary>
     Private Sub txtFechaIni_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtFechaIni.LostFocus
         Me.txtFechaIni.SelectionLength = 0
-        Me.txtFechaIni.Text = ValCDate(Me.txtFechaIni.Text, "e", CDate(Now.Date))
-        Me.FechaInicio = ValCDate(Me.txtFechaIni.Text, "i", CDate(Now.Date))
+        Me.txtFechaIni.Text = ValCDate(Me.txtFechaIni.Text, "e", Now.Date)
+        Me.FechaInicio = ValCDate(Me.txtFechaIni.Text, "i", Now.Date)
     End Sub
     Private Sub txtFechaFin_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtFechaFin.KeyDown
         If e.KeyCode = Keys.F3 Then
@@ -231,8 +231,8 @@ Partial Public Class frmFraEmiAlb
         If e.KeyChar = Convert.ToChar(Keys.Back) Then
         ElseIf e.KeyChar = Convert.ToChar(Keys.Enter) Then
             Me.txtFechaFin.SelectionLength = 0
-            Me.txtFechaFin.Text = ValCDate(Me.txtFechaFin.Text, "e", CDate(Now.Date))
-            Me.FechaFinal = ValCDate(Me.txtFechaFin.Text, "i", CDate(Now.Date))
+            Me.txtFechaFin.Text = ValCDate(Me.txtFechaFin.Text, "e", Now.Date)
+            Me.FechaFinal = ValCDate(Me.txtFechaFin.Text, "i", Now.Date)
             e.Handled = True
         Else
             Dim ValidKeys As String = "1234567890/" ' Teclas validas 
@@ -241,8 +241,8 @@ Partial Public Class frmFraEmiAlb
     End Sub
     Private Sub txtFechaFin_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtFechaFin.LostFocus
         Me.txtFechaFin.SelectionLength = 0
-        Me.txtFechaFin.Text = ValCDate(Me.txtFechaFin.Text, "e", CDate(Now.Date))
-        Me.FechaFinal = ValCDate(Me.txtFechaFin.Text, "i", CDate(Now.Date))
+        Me.txtFechaFin.Text = ValCDate(Me.txtFechaFin.Text, "e", Now.Date)
+        Me.FechaFinal = ValCDate(Me.txtFechaFin.Text, "i", Now.Date)
     End Sub
     ''' <summary>
     ''' Any cell edit marks pending changes, and those are written before a refill, a print, a
