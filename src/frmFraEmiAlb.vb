@@ -44,8 +44,8 @@ Partial Public Class frmFraEmiAlb
         Me.WindowState = FormWindowState.Maximized
 
         ' This query only sets up the table columns and the grid layout; btnMostrar_Click replaces
-        ' its WHERE clause. Its column list must match the ones built at 624 and 635, because the
-        ' grid code below names these columns.
+        ' its WHERE clause. Its column list must match the two built in btnMostrar_Click, because
+        ' the grid code below names these columns.
         strQry = "SELECT Albaranes.Sel,Albaranes.Impr,Albaranes.Alb_Id,Albaranes.Numero,Albaranes.Fecha,Clientes.Nombre,Albaranes.Importe,Albaranes.FraNum," _
                & "Albaranes.Cl_Id,Albaranes.FP_Id" _
                & " FROM Albaranes INNER JOIN Clientes ON Albaranes.Cl_Id = Clientes.Cl_Id" _
