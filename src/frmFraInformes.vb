@@ -1,5 +1,4 @@
 Option Explicit On
-Imports System.Data
 Imports System.Data.OleDb
 ''' <summary>
 ''' Report screen for invoice lines. The same FROM/JOIN text is built in Load and in
