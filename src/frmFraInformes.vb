@@ -244,7 +244,7 @@ Public Class frmFraInformes
                     End If
                     ' Val reads digits up to the first other character and gives 0 for empty text.
                     ' For example, "12a" becomes 12 and "" becomes 0.
-                    WhereString = WhereString & " (Facturas.Numero BETWEEN " & CStr(CLng(Val(txtNumFraIni.Text))) & " AND " & CStr(CLng(Val(txtNumFraFin.Text))) & ")"
+                    WhereString = WhereString & " (Facturas.Numero BETWEEN " & CLng(Val(txtNumFraIni.Text)) & " AND " & CLng(Val(txtNumFraFin.Text)) & ")"
                     FiltroOK = True
                 End If
                 If chkFechasFacturas.Checked Then
