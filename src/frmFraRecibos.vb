@@ -390,10 +390,10 @@ Public Class frmFraRecibos
     Private Sub btnMostrar_Click(sender As Object, e As EventArgs) Handles btnMostrar.Click
         Dim cmdSeleccion As OleDb.OleDbCommand
         Dim mImporte As Double
-        Dim mTrue As Boolean
+        Dim mFiltro As Boolean
         Dim strFrom As String
 
-        mTrue = False       'Por defecto
+        mFiltro = False       'Por defecto
         ' Pending edits, the current row's too, are saved first because the loaded rows are
         ' discarded further down.
         If dgvRecibos.IsCurrentCellInEditMode Then dgvRecibos.EndEdit()
@@ -409,50 +409,50 @@ Public Class frmFraRecibos
             strFrom += " ON Recibos.Cl_Id = Clientes.Cl_Id)"
             strFrom += " ON Recibos.ER_Id = EstRec.ER_Id"
 
-            ' mTrue records whether a condition has already been written, so the next one is
+            ' mFiltro records whether a condition has already been written, so the next one is
             ' preceded by AND. For example, Cliente with Cl_Id 5 plus Estado with ER_Id 2 gives "
             ' WHERE (Recibos.Cl_Id = 5) AND (Recibos.ER_Id =2)".
             If chkFactura.Checked Or chkCliente.Checked Or chkFechaEmision.Checked Or chkFechaVto.Checked Or chkEstado.Checked Or chkSelec.Checked Or chkImpresos.Checked Then
                 strFrom += " WHERE"
                 If chkFactura.Checked Then
                     strFrom += " (Recibos.Fra_Id = " & mregFra.Fra_Id & ")"
-                    mTrue = True
+                    mFiltro = True
                 End If
                 If chkCliente.Checked Then
-                    If mTrue Then strFrom += " AND"
+                    If mFiltro Then strFrom += " AND"
                     strFrom += " (Recibos.Cl_Id = " & mregCli.Cl_Id & ")"
-                    mTrue = True
+                    mFiltro = True
                 End If
                 If chkFechaEmision.Checked Then
-                    If mTrue Then strFrom += " AND"
+                    If mFiltro Then strFrom += " AND"
                     strFrom += " (Recibos.Fecha BETWEEN "
                     ' Both date filters share FechaInicio and FechaFinal, so issue and due dates
                     ' are checked against the same range.
                     strFrom = strFrom & "#" & FechaInicio & "# AND #" & FechaFinal & "#)"
-                    mTrue = True
+                    mFiltro = True
                 End If
                 If chkFechaVto.Checked Then
-                    If mTrue Then strFrom += " AND"
+                    If mFiltro Then strFrom += " AND"
                     strFrom += " (Recibos.Vto BETWEEN "
                     strFrom = strFrom & "#" & FechaInicio & "# AND #" & FechaFinal & "#)"
-                    mTrue = True
+                    mFiltro = True
                 End If
                 If chkEstado.Checked Then
-                    If mTrue Then strFrom += " AND"
+                    If mFiltro Then strFrom += " AND"
                     strFrom += " (Recibos.ER_Id =" & mregER.ER_Id & ")"
-                    mTrue = True
+                    mFiltro = True
                 End If
 
                 If chkSelec.Checked Then
-                    If mTrue Then strFrom += " AND"
+                    If mFiltro Then strFrom += " AND"
                     strFrom += " (Recibos.Sel = True)"
-                    mTrue = True
+                    mFiltro = True
                 End If
 
                 If chkImpresos.Checked Then
-                    If mTrue Then strFrom += " AND"
+                    If mFiltro Then strFrom += " AND"
                     strFrom += " (Recibos.Impr = True)"
-                    mTrue = True
+                    mFiltro = True
                 End If
             End If
 
@@ -488,7 +488,7 @@ Public Class frmFraRecibos
             If chkSelec.Checked Then
                 strQryImpr = strQry
             Else
-                If mTrue Then
+                If mFiltro Then
                     strFrom += " AND (Recibos.Sel = True)"
                 Else
                     strFrom += " WHERE (Recibos.Sel = True)"
