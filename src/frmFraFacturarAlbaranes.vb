@@ -343,16 +343,16 @@ Public Class frmFraFacturarAlbaranes
                 If Fila("Sel") = True Then
                     ' FacturarAlbaran receives the note's Numero column, not Alb_Id.
                     Dim anNumAlb As Long = Fila("Numero")
-                    Dim anClIdPri As Long = Fila("Cl_Id")
-                    Dim anFPId_Primer As Long = Fila("FP_Id")
-                    If anClId = 0 Then anClId = anClIdPri
-                    If (anClIdPri = anClId And Me.chkAgruparClientes.Checked) Or Me.chkAgruparClientes.Checked = False Then
+                    Dim anClIdFila As Long = Fila("Cl_Id")
+                    Dim anFPIdFila As Long = Fila("FP_Id")
+                    If anClId = 0 Then anClId = anClIdFila
+                    If (anClIdFila = anClId And Me.chkAgruparClientes.Checked) Or Me.chkAgruparClientes.Checked = False Then
                         'Facturar Albaranes
                         modSyroRex.FacturarAlbaran(anNumAlb, NumFra, Me.cmbTipoFecha.SelectedIndex, Me.txtFechaFra.Text, False, Me.chkInsCampañas.Checked, True, True)
                         Fila("Sel") = False
                         Pendiente = True
-                        anClId = anClIdPri
-                        anFPId = anFPId_Primer
+                        anClId = anClIdFila
+                        anFPId = anFPIdFila
                         ' FacturarAlbaran hands back in NumFra the invoice the note went on. It is
                         ' 0 only when a note with no starting number was not invoiced.
                         If NumFra > 0 Then
