@@ -243,14 +243,14 @@ Public Class frmFraEmiFras
         Dim strPermitido As String
 
         ' Backspace is let through here because it is not in the permitted list below.
-        If e.KeyChar = ControlChars.Back Then
+        If e.KeyChar = Convert.ToChar(Keys.Back) Then
             Exit Sub
         End If
 
         ' Enter and leaving the box both rewrite the text with the "e" form. They keep the "i"
         ' form in FechaInicio, which btnMostrar_Click places between # marks. FechaInicio changes
         ' only on these two events.
-        If e.KeyChar = ControlChars.Cr Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             txtFechaIni.SelectionLength = 0
             txtFechaIni.Text = ValCDate(txtFechaIni.Text, "e", Now.Date)
             FechaInicio = ValCDate(txtFechaIni.Text, "i", Now.Date)
@@ -290,11 +290,11 @@ Public Class frmFraEmiFras
     Private Sub txtFechaFin_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtFechaFin.KeyPress
         Dim strPermitido As String
 
-        If e.KeyChar = ControlChars.Back Then
+        If e.KeyChar = Convert.ToChar(Keys.Back) Then
             Exit Sub
         End If
 
-        If e.KeyChar = ControlChars.Cr Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             txtFechaFin.SelectionLength = 0
             txtFechaFin.Text = ValCDate(txtFechaFin.Text, "e", Now.Date)
             FechaFinal = ValCDate(txtFechaFin.Text, "i", Now.Date)
