@@ -281,9 +281,9 @@ Public Class frmFraRecibos
     End Sub
 
     Private Sub dgvRecibos_ColumnHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles dgvRecibos.ColumnHeaderMouseClick
-        Dim mTrue As Boolean
+        Dim marcar As Boolean
 
-        mTrue = False       'Por defecto
+        marcar = False       'Por defecto
         ' A checkbox still in edit mode is committed first, so the loop below does not have its
         ' value overwritten by the pending edit.
         If dgvRecibos.IsCurrentCellInEditMode Then
@@ -294,23 +294,23 @@ Public Class frmFraRecibos
         ' A left click on the header ticks the column for every loaded row, and any other button
         ' clears it. Only rows of the current filter are affected, and they are saved at once.
         If e.Button = Windows.Forms.MouseButtons.Left Then
-            mTrue = True
+            marcar = True
         Else
-            mTrue = False
+            marcar = False
         End If
 
         Try
             Select Case dgvRecibos.Columns(e.ColumnIndex).Name
                 Case "Sel"
                     For Each drRow As DataRow In dsBase.Tables("Recibos").Rows
-                        drRow.Item("Sel") = mTrue
+                        drRow.Item("Sel") = marcar
                     Next
                     daRecibos.Update(dsBase, "Recibos")
                     mFichaChange = False
                     dgvRecibos.Refresh()
                 Case "Impr"
                     For Each drRow As DataRow In dsBase.Tables("Recibos").Rows
-                        drRow.Item("Impr") = mTrue
+                        drRow.Item("Impr") = marcar
                     Next
                     daRecibos.Update(dsBase, "Recibos")
                     mFichaChange = False
