@@ -43,12 +43,12 @@ Public Module BaseDePrueba
             Next
             Return
         End If
-        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "recibos" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(dir)
-        Using w As New IO.BinaryWriter(IO.File.Create(IO.Path.Combine(dir, "Config.dat")))
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "principal" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Using w As New BinaryWriter(File.Create(Path.Combine(dir, "Config.dat")))
             w.Write(modSyroRex.strArchivo)
         End Using
-        IO.Directory.SetCurrentDirectory(dir)
+        Directory.SetCurrentDirectory(dir)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub() If Formas.Forms.frmFraAcercade.Visible Then Formas.Forms.frmFraAcercade.Close()
         t.Start()
